@@ -473,7 +473,7 @@ Partial Public Class Base_station_frm
         End If
     End Sub
 
-    Private Sub Base_station_frm_Load(sender As Object, e As EventArgs)
+    Private Sub Base_station_frm_Load(sender As Object, e As EventArgs) Handles MyBase.Load
         If My.Computer.FileSystem.FileExists("api.lst") Then
             ' Only the first line of api.lst is used.
             Dim strArrayApi As String() = IO.File.ReadAllLines(Application.StartupPath + "\api.lst")

@@ -11,7 +11,7 @@ Partial Public Class Base_station_frm
     Friend WithEvents jpass_txt As TextBox
     Friend WithEvents Label16 As Label
 
-    Private Sub getcors_btn_Click(sender As Object, e As EventArgs)
+    Private Sub getcors_btn_Click(sender As Object, e As EventArgs) Handles getcors_btn.Click
         Dim s_string As String = Format(Form1.t_start, "yyyyMMdd HHmmss").ToString
         Dim e_string As String = Format(Form1.t_end, "yyyyMMdd HHmmss")
 
@@ -283,7 +283,7 @@ DOWNLOAD_HTTPS:
 
 
     End Sub
-    Private Sub get_vrs_btn_Click(sender As Object, e As EventArgs)
+    Private Sub get_vrs_btn_Click(sender As Object, e As EventArgs) Handles get_vrs_btn.Click
         ' If either field is empty the click does nothing, and no message is shown.
         If juser_txt.Text = "" Or jpass_txt.Text = "" Then
             Exit Sub

@@ -346,13 +346,13 @@ Partial Public Class Base_station_frm
 
     End Function
 
-    Private Sub download_allday_Click(sender As Object, e As EventArgs)
+    Private Sub download_allday_Click(sender As Object, e As EventArgs) Handles download_allday.Click
         Call get_alldayfile()
 
 
     End Sub
 
-    Private Sub show_allday_lst_Click(sender As Object, e As EventArgs)
+    Private Sub show_allday_lst_Click(sender As Object, e As EventArgs) Handles show_allday_lst.Click
         Try
             show_allday_lst.Enabled = False
             Dim apiurl As String = "https://rinex-api.alldayrtk.com.au/List.Sites"
@@ -390,7 +390,7 @@ Partial Public Class Base_station_frm
 
     End Sub
 
-    Private Sub Button1_Click_1(sender As Object, e As EventArgs)
+    Private Sub Button1_Click_1(sender As Object, e As EventArgs) Handles Button1.Click
         OpenFileDialog1.Filter = "Compressed Rinex Files|*.*d"
         Form1.graph_box.Visible = False
         If OpenFileDialog1.ShowDialog() = DialogResult.OK Then
@@ -423,7 +423,7 @@ Partial Public Class Base_station_frm
         End If
     End Sub
 
-    Private Sub ubx2rnx_Click(sender As Object, e As EventArgs)
+    Private Sub ubx2rnx_Click(sender As Object, e As EventArgs) Handles ubx2rnx.Click
         OpenFileDialog1.Filter = "UBX File|*.UBX"
         Form1.graph_box.Visible = False
 
@@ -468,7 +468,7 @@ Partial Public Class Base_station_frm
         End If
     End Sub
 
-    Private Sub LinkLabel1_LinkClicked(sender As Object, e As LinkLabelLinkClickedEventArgs)
+    Private Sub LinkLabel1_LinkClicked(sender As Object, e As LinkLabelLinkClickedEventArgs) Handles LinkLabel1.LinkClicked
         System.Diagnostics.Process.Start("https://app.makeitaccurate.com/app")
     End Sub
 End Class

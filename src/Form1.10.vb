@@ -259,7 +259,7 @@ Partial Public Class Form1
     End Sub
 
     Public Shared base_cs As Boolean
-    Private Sub Label8_Click(sender As Object, e As EventArgs)
+    Private Sub Label8_Click(sender As Object, e As EventArgs) Handles Label8.Click
         base_cs = True
         CS_form.ShowDialog()
     End Sub
@@ -368,7 +368,7 @@ Partial Public Class Form1
             processStartInfo.WorkingDirectory = pt
             processStartInfo.FileName = "gs.bat"
             processStartInfo.WindowStyle = ProcessWindowStyle.Hidden
-            JProcess = Process.Start(processStartInfo)
+            JProcess = Diagnostics.Process.Start(processStartInfo)
             ' The batch must finish before o.csv is read.
             If Not JProcess.HasExited And JProcess IsNot Nothing Then
                 JProcess.WaitForExit()

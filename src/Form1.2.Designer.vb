@@ -70,5 +70,31 @@ Partial Class Form1
     Friend WithEvents Z As System.Windows.Forms.DataGridViewTextBoxColumn
     Friend WithEvents total_events_lbl As System.Windows.Forms.Label
     Friend WithEvents status As System.Windows.Forms.Label
+    Friend WithEvents ActivateLabel As System.Windows.Forms.Label
+    Friend WithEvents Chart2 As System.Windows.Forms.DataVisualization.Charting.Chart
+    Friend WithEvents Label1 As System.Windows.Forms.Label
+    Friend WithEvents Label10 As System.Windows.Forms.Label
+    Friend WithEvents Label11 As System.Windows.Forms.Label
+    Friend WithEvents Label16 As System.Windows.Forms.Label
+    Friend WithEvents Label19 As System.Windows.Forms.Label
+    Friend WithEvents Label2 As System.Windows.Forms.Label
+    Friend WithEvents Label23 As System.Windows.Forms.Label
+    Friend WithEvents Label24 As System.Windows.Forms.Label
+    Friend WithEvents Label25 As System.Windows.Forms.Label
+    Friend WithEvents Label3 As System.Windows.Forms.Label
+    Friend WithEvents Label4 As System.Windows.Forms.Label
+    Friend WithEvents Label5 As System.Windows.Forms.Label
+    Friend WithEvents Label7 As System.Windows.Forms.Label
+    Friend WithEvents Label8 As System.Windows.Forms.Label
+    Friend WithEvents MaskAngle As System.Windows.Forms.ComboBox
+    Friend WithEvents Panel7 As System.Windows.Forms.Panel
+    Friend WithEvents PictureBox2 As System.Windows.Forms.PictureBox
+    Friend WithEvents PictureBox4 As System.Windows.Forms.PictureBox
+    Friend WithEvents Undo_point As System.Windows.Forms.Button
+    Friend WithEvents base_time_labl As System.Windows.Forms.Label
+    Friend WithEvents basernx_label As System.Windows.Forms.Label
+    Friend WithEvents graph_box As System.Windows.Forms.GroupBox
+    Friend WithEvents model_label As System.Windows.Forms.Label
+    Friend WithEvents ppklog_label As System.Windows.Forms.Label
 
 End Class

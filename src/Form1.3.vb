@@ -5,7 +5,7 @@ Imports System.Windows.Forms.DataVisualization.Charting
 Partial Public Class Form1
     Inherits System.Windows.Forms.Form
 
-    Private Sub Form1_Load(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub Form1_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         Try
             Dim _versionInfo As FileVersionInfo = FileVersionInfo.GetVersionInfo(Assembly.GetExecutingAssembly().Location)
             Dim _myNewVersion As String = $"{_versionInfo.ProductMajorPart}.{_versionInfo.ProductMinorPart}.{_versionInfo.ProductBuildPart}"
@@ -142,8 +142,8 @@ Partial Public Class Form1
             CType(Chart2.ChartAreas(0), ChartArea).AxisY.MinorGrid.Enabled = False
             CType(Chart2.ChartAreas(0), ChartArea).AxisX.MajorTickMark.Enabled = False
             CType(Chart2.ChartAreas(0), ChartArea).AxisY.MajorTickMark.Enabled = False
-            CType(Chart2.Series(0), Series).BorderWidth = 6
-            CType(Chart2.Series(1), Series).BorderWidth = 6
+            CType(Chart2.Series(0), DataVisualization.Charting.Series).BorderWidth = 6
+            CType(Chart2.Series(1), DataVisualization.Charting.Series).BorderWidth = 6
             Try
                 ' Seconds are counted from the reference instant used as the GPS time origin,
                 ' using local clock time. Only the differences between entries matter to the check
@@ -288,8 +288,8 @@ Partial Public Class Form1
             CType(Chart1.ChartAreas(0), ChartArea).AxisY.MinorGrid.LineDashStyle = System.Windows.Forms.DataVisualization.Charting.ChartDashStyle.Dot
             CType(Chart1.ChartAreas(0), ChartArea).AxisX.MinorGrid.LineColor = Color.LightGray
             CType(Chart1.ChartAreas(0), ChartArea).AxisX.MinorGrid.LineColor = Color.LightGray
-            CType(Chart1.Series(0), Series).MarkerColor = Color.Red
-            CType(Chart1.Series(0), Series).MarkerStyle = System.Windows.Forms.DataVisualization.Charting.MarkerStyle.Circle
+            CType(Chart1.Series(0), DataVisualization.Charting.Series).MarkerColor = Color.Red
+            CType(Chart1.Series(0), DataVisualization.Charting.Series).MarkerStyle = System.Windows.Forms.DataVisualization.Charting.MarkerStyle.Circle
             ' This is the last assignment to the X minor grid colour, so Gray is the one that
             ' takes effect.
             CType(Chart1.ChartAreas(0), ChartArea).AxisX.MinorGrid.LineColor = Color.Gray
@@ -348,16 +348,16 @@ Partial Public Class Form1
             ' The same positional rule applies here. Regions occupy indices 0 to 17 in the order
             ' added, and every Nodes(n) call must match.
             Projections_form.projected_list.Nodes.Add("Africa")
-            For Each name In KnownCoordinateSystems.Projected.Africa.Names
+            For Each name As String In KnownCoordinateSystems.Projected.Africa.Names
                 Projections_form.projected_list.Nodes(0).Nodes.Add(name)
             Next
             Projections_form.projected_list.Nodes.Add("Asia")
-            For Each name In KnownCoordinateSystems.Projected.Asia.Names
+            For Each name As String In KnownCoordinateSystems.Projected.Asia.Names
                 Projections_form.projected_list.Nodes(1).Nodes.Add(name)
             Next
 
             Projections_form.projected_list.Nodes.Add("Europe")
-            For Each name In KnownCoordinateSystems.Projected.Europe.Names
+            For Each name As String In KnownCoordinateSystems.Projected.Europe.Names
                 Projections_form.projected_list.Nodes(2).Nodes.Add(name)
             Next
 
@@ -367,41 +367,41 @@ Partial Public Class Form1
             For aus_code = 48 To 58
                 Projections_form.projected_list.Nodes(3).Nodes.Add("GDA2020 MGA Zone " + aus_code.ToString)
             Next
-            For Each name In KnownCoordinateSystems.Projected.NationalGridsAustralia.Names
+            For Each name As String In KnownCoordinateSystems.Projected.NationalGridsAustralia.Names
                 Projections_form.projected_list.Nodes(3).Nodes.Add(name)
             Next
 
             Projections_form.projected_list.Nodes.Add("Canada")
-            For Each name In KnownCoordinateSystems.Projected.NationalGridsCanada.Names
+            For Each name As String In KnownCoordinateSystems.Projected.NationalGridsCanada.Names
                 Projections_form.projected_list.Nodes(4).Nodes.Add(name)
             Next
             Projections_form.projected_list.Nodes.Add("India")
-            For Each name In KnownCoordinateSystems.Projected.NationalGridsIndia.Names
+            For Each name As String In KnownCoordinateSystems.Projected.NationalGridsIndia.Names
                 Projections_form.projected_list.Nodes(5).Nodes.Add(name)
             Next
             Projections_form.projected_list.Nodes.Add("JGD_2011 Japan")
             ' This produces "JapanZone_1" to "JapanZone_19".
-            For z = 1 To 19
+            For z As Integer = 1 To 19
                 Projections_form.projected_list.Nodes(6).Nodes.Add("JapanZone_" + z.ToString)
             Next
 
             Projections_form.projected_list.Nodes.Add("National Coordinate Systems Worldwide")
-            For Each name In KnownCoordinateSystems.Projected.NationalGrids.Names
+            For Each name As String In KnownCoordinateSystems.Projected.NationalGrids.Names
                 Projections_form.projected_list.Nodes(7).Nodes.Add(name)
             Next
 
             Projections_form.projected_list.Nodes.Add("NewZealand")
-            For Each name In KnownCoordinateSystems.Projected.NationalGridsNewZealand.Names
+            For Each name As String In KnownCoordinateSystems.Projected.NationalGridsNewZealand.Names
                 Projections_form.projected_list.Nodes(8).Nodes.Add(name)
             Next
 
             Projections_form.projected_list.Nodes.Add("Norway")
-            For Each name In KnownCoordinateSystems.Projected.NationalGridsNorway.Names
+            For Each name As String In KnownCoordinateSystems.Projected.NationalGridsNorway.Names
                 Projections_form.projected_list.Nodes(9).Nodes.Add(name)
             Next
 
             Projections_form.projected_list.Nodes.Add("Sweden")
-            For Each name In KnownCoordinateSystems.Projected.NationalGridsSweden.Names
+            For Each name As String In KnownCoordinateSystems.Projected.NationalGridsSweden.Names
                 Projections_form.projected_list.Nodes(10).Nodes.Add(name)
             Next
 
@@ -414,19 +414,19 @@ Partial Public Class Form1
             names.AddRange(KnownCoordinateSystems.Projected.StatePlaneNad1983Feet.Names)
             names.AddRange(KnownCoordinateSystems.Projected.StatePlaneNad1983.Names)
             names.AddRange(KnownCoordinateSystems.Projected.StatePlaneNad1927.Names)
-            For Each name In names.OrderBy(Function(name) name)
+            For Each name As String In names.OrderBy(Function(n) n)
                 Projections_form.projected_list.Nodes(11).Nodes.Add(name)
             Next
 
 
             Projections_form.projected_list.Nodes.Add("Polar")
-            For Each name In KnownCoordinateSystems.Projected.Polar.Names
+            For Each name As String In KnownCoordinateSystems.Projected.Polar.Names
                 Projections_form.projected_list.Nodes(12).Nodes.Add(name)
             Next
 
 
             Projections_form.projected_list.Nodes.Add("SouthAmerica")
-            For Each name In KnownCoordinateSystems.Projected.SouthAmerica.Names
+            For Each name As String In KnownCoordinateSystems.Projected.SouthAmerica.Names
                 Projections_form.projected_list.Nodes(13).Nodes.Add(name)
             Next
 
@@ -437,15 +437,15 @@ Partial Public Class Form1
 
 
             Projections_form.projected_list.Nodes.Add("UTM_NAD1983")
-            For Each name In KnownCoordinateSystems.Projected.UtmNad1983.Names
+            For Each name As String In KnownCoordinateSystems.Projected.UtmNad1983.Names
                 Projections_form.projected_list.Nodes(15).Nodes.Add(name)
             Next
             Projections_form.projected_list.Nodes.Add("UTM_WGS1984")
-            For Each name In KnownCoordinateSystems.Projected.UtmWgs1984.Names
+            For Each name As String In KnownCoordinateSystems.Projected.UtmWgs1984.Names
                 Projections_form.projected_list.Nodes(16).Nodes.Add(name)
             Next
             Projections_form.projected_list.Nodes.Add("WorldSpheroid")
-            For Each name In KnownCoordinateSystems.Projected.WorldSpheroid.Names
+            For Each name As String In KnownCoordinateSystems.Projected.WorldSpheroid.Names
                 Projections_form.projected_list.Nodes(17).Nodes.Add(name)
             Next
 

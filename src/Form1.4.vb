@@ -13,9 +13,9 @@ Partial Public Class Form1
     ''' <summary>
     ''' Pairs of row index and that row's earlier time, one pair per inserted point.
     ''' </summary>
-    Dim new_point_inx As ArrayList 'массив хранит индекс добавляемого последнего добавленого евента в таблице, и индекс выделенной строки
-    Dim deleted_point_inx As ArrayList 'массив хранит индекс, и столбцы удаленной строки таблицы, для последующего их восстановления
-    Dim ts_original As ArrayList
+    Dim new_point_inx As New ArrayList 'массив хранит индекс добавляемого последнего добавленого евента в таблице, и индекс выделенной строки
+    Dim deleted_point_inx As New ArrayList 'массив хранит индекс, и столбцы удаленной строки таблицы, для последующего их восстановления
+    Dim ts_original As New ArrayList
     Public Shared firstMarkTime As Date 'первое время время по первому эвету из файла events2.mrk
 
     Friend WithEvents Insert As System.Windows.Forms.Button
@@ -315,7 +315,7 @@ Partial Public Class Form1
 
     End Sub
 
-    Private Sub Insert_Click(sender As Object, e As EventArgs)
+    Private Sub Insert_Click(sender As Object, e As EventArgs) Handles Insert.Click
         ' Needs exactly two selected rows. SelectedRows order follows the selection, hence the
         ' swap below.
         If DataGridView1.Rows.GetRowCount(DataGridViewElementStates.Selected) <> 2 Then Exit Sub
@@ -399,7 +399,7 @@ Partial Public Class Form1
 
     End Sub
 
-    Private Sub Undo_point_Click(sender As Object, e As EventArgs)
+    Private Sub Undo_point_Click(sender As Object, e As EventArgs) Handles Undo_point.Click
         ' Undoes the last inserted point. This and the restore of deleted rows below can both run
         ' on one click.
         If new_point_inx.Count <> 0 Then

@@ -27,7 +27,7 @@ Partial Public Class Form1
 
     Dim con As String
 
-    Dim img_dist As ArrayList 'list dist between images
+    Dim img_dist As New ArrayList 'list dist between images
 
     Private WithEvents Plot_Process As Diagnostics.Process
 
@@ -37,7 +37,7 @@ Partial Public Class Form1
     Dim geoidCount As Integer
     Dim geoid0 As Double
 
-    Public Shared photo_ori As ArrayList
+    Public Shared photo_ori As New ArrayList
     Public Shared is_geotagged As Boolean
     Public Shared dat_name As String
 
@@ -593,7 +593,7 @@ Partial Public Class Form1
     ''' 150 ms, blocking the UI for about a second. An index with no chart point is silently
     ''' ignored.
     ''' </summary>
-    Private Sub DataGridView1_CellContentClick(ByVal sender As System.Object, ByVal e As System.Windows.Forms.DataGridViewCellEventArgs)
+    Private Sub DataGridView1_CellContentClick(ByVal sender As System.Object, ByVal e As System.Windows.Forms.DataGridViewCellEventArgs) Handles DataGridView1.CellContentClick
         Try
             Dim f As Integer = DataGridView1.Rows(e.RowIndex).Index
             If DataGridView1.SelectedRows.Count <> 0 Then

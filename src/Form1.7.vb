@@ -6,7 +6,7 @@ Partial Public Class Form1
 
     Public img_path As String
     Public Shared local_projection As String
-    Dim orignal_rows As ArrayList
+    Dim orignal_rows As New ArrayList
 
     Friend WithEvents ProgressBar1 As System.Windows.Forms.ProgressBar
 

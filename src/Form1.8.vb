@@ -13,7 +13,7 @@ Imports MathNet.Numerics.LinearAlgebra
 Partial Public Class Form1
     Inherits System.Windows.Forms.Form
 
-    Dim inter As ArrayList
+    Dim inter As New ArrayList
     Public froll, fpitch, fyaw As Double
     Private delta As Double
     Private sline As Integer

@@ -11,15 +11,15 @@ Partial Public Class Form1
     Inherits System.Windows.Forms.Form
 
     Public Shared gps_week As Double
-    Public xyz As ArrayList
-    Public coords_geo As ArrayList
+    Public xyz As New ArrayList
+    Public coords_geo As New ArrayList
     Public startnumber As Integer
     Public count As Integer
     Private event_found As Boolean
     Private event_found0 As Boolean
-    Public ts As ArrayList
-    Private xyz_original As ArrayList
-    Private coords_geo_original As ArrayList
+    Public ts As New ArrayList
+    Private xyz_original As New ArrayList
+    Private coords_geo_original As New ArrayList
     Public t_start As DateTime
     Private processing_type As String
     Public decimal_char As String
@@ -31,13 +31,23 @@ Partial Public Class Form1
     Public Shared fn5 As String
     Public Shared fn6 As String
     Private week0 As Double
-    Private marks_offset As ArrayList
+    Private marks_offset As New ArrayList
     Private max_images As Integer
     Public cversion As Double
     Public Shared geoid_name As String
     Public Shared leap_sec As Double
     Public Shared is_nav As Boolean
     Public Shared trial As Boolean
+    Public custom_xml As New ArrayList
+    Public extractedForwardCameraCoordinates As New DataTable
+    Public tolerance As Double
+    Public blnBaseLoaded As Boolean
+    Public partnersDemo As Boolean
+    Public max_days As Integer
+    Public max_usage As Integer
+    Public rover_cords(1) As Double
+    Public rover_ecef(2) As Double
+    Public base_rinex_files As String()
 
     Friend WithEvents Chart1 As System.Windows.Forms.DataVisualization.Charting.Chart
     Friend WithEvents DataGridView1 As System.Windows.Forms.DataGridView

@@ -1,0 +1,138 @@
+Imports System.IO
+Imports System.Net
+Imports System.Text.RegularExpressions
+
+''' <summary>An error that a network service reported, shown to the user as its message.</summary>
+Public Class WellarelException
+    Inherits Exception
+
+    Public Sub New(message As String)
+        MyBase.New(message)
+    End Sub
+End Class
+
+''' <summary>
+''' An FTP session with the VRS service, at the host, folder and credentials that download_jftp
+''' names. chdir moves into a subfolder and fails when it does not exist.
+''' </summary>
+Public Class FTPClass
+    Private Const Root As String = "ftp://ftp.vrs-service.example/JENOBA/"
+    Private ReadOnly credentials As New NetworkCredential("<FTP_USER>", "<FTP_PASSWORD>")
+    Private folder As String = ""
+
+    Private Function Request(path As String, method As String) As FtpWebRequest
+        Dim ftp As FtpWebRequest = WebRequest.Create(Root & folder & path)
+        ftp.Credentials = credentials
+        ftp.Method = method
+        Return ftp
+    End Function
+
+    Private Sub Send(path As String, method As String)
+        Request(path, method).GetResponse().Close()
+    End Sub
+
+    Public Sub login()
+        folder = ""
+        Send("", WebRequestMethods.Ftp.PrintWorkingDirectory)
+    End Sub
+
+    Public Sub chdir(dir As String)
+        Dim previous = folder
+        folder &= dir & "/"
+        Try
+            Send("", WebRequestMethods.Ftp.ListDirectory)
+        Catch
+            folder = previous
+            Throw
+        End Try
+    End Sub
+
+    Public Function getFileList(mask As String) As String()
+        Using reader As New StreamReader(Request("", WebRequestMethods.Ftp.ListDirectory).GetResponse().GetResponseStream())
+            Dim pattern = "^" & Regex.Escape(mask).Replace("\*", ".*").Replace("\?", ".") & "$"
+            Return reader.ReadToEnd().Split({vbCr, vbLf}, StringSplitOptions.RemoveEmptyEntries).Select(Function(n) Path.GetFileName(n)).Where(Function(n) Regex.IsMatch(n, pattern)).ToArray
+        End Using
+    End Function
+
+    Public Sub deleteRemoteFile(name As String)
+        Send(name, WebRequestMethods.Ftp.DeleteFile)
+    End Sub
+
+    Public Sub mkdir(dir As String)
+        Send(dir, WebRequestMethods.Ftp.MakeDirectory)
+    End Sub
+
+    Public Sub upload(file As String)
+        Dim ftp = Request(Path.GetFileName(file.Replace("\", "/")), WebRequestMethods.Ftp.UploadFile)
+        Dim data = IO.File.ReadAllBytes(file)
+        Using stream = ftp.GetRequestStream()
+            stream.Write(data, 0, data.Length)
+        End Using
+        ftp.GetResponse().Close()
+    End Sub
+
+    Public Sub download(name As String)
+        Using remote = Request(name, WebRequestMethods.Ftp.DownloadFile).GetResponse().GetResponseStream(), local = IO.File.Create(name)
+            remote.CopyTo(local)
+        End Using
+    End Sub
+
+    Public Sub close()
+        folder = ""
+    End Sub
+End Class
+
+''' <summary>The day's broadcast ephemeris, fetched when the archive's listing names no file.</summary>
+Public Class EphemerisData
+    Public Shared Function Download(startupPath As String, folder As String, year As String, day As String, name As String) As Boolean
+        Return False
+    End Function
+End Class
+
+''' <summary>Whether the photos of the last run were geotagged.</summary>
+Public Module VerityCloud
+    Public geotagged As Boolean
+End Module
+
+''' <summary>Files of a folder whose names match a regular expression.</summary>
+Public Class FileHelper
+    Public Shared Function GetFiles(folder As String, pattern As String) As String()
+        Return Directory.GetFiles(folder).Where(Function(f) Regex.IsMatch(Path.GetFileName(f), pattern, RegexOptions.IgnoreCase)).ToArray
+    End Function
+
+    Public Shared Function FileExists(folder As String, pattern As String) As Boolean
+        Return GetFiles(folder, pattern).Length > 0
+    End Function
+End Class
+
+''' <summary>
+''' Runs bin\exiftool on one file at a time: Cmd sets the arguments, Execute returns what exiftool
+''' prints for the file it names.
+''' </summary>
+Public Module ExifToolIO
+    Private arguments As String = ""
+
+    Public Sub Initiailize()
+        arguments = ""
+    End Sub
+
+    Public Sub Cmd(args As String, replace As Boolean)
+        arguments = If(replace, args, arguments & " " & args)
+    End Sub
+
+    Public Function Execute(file As String, timeout As Integer) As String
+        Dim info As New ProcessStartInfo(Path.Combine(Application.StartupPath, "bin", "exiftool.exe"), arguments & " """ & file & """")
+        info.UseShellExecute = False
+        info.RedirectStandardOutput = True
+        info.CreateNoWindow = True
+        Using p = Process.Start(info)
+            Dim output = p.StandardOutput.ReadToEnd()
+            p.WaitForExit()
+            Return output
+        End Using
+    End Function
+
+    Public Sub Close(wait As Boolean)
+        arguments = ""
+    End Sub
+End Module

@@ -1,0 +1,113 @@
+Imports System.Reflection
+
+''' <summary>
+''' Closes every dialog that opens while it runs (message boxes and the program's own dialogs),
+''' recording "type|caption|message" for each, so that a modal dialog never hangs a test.
+''' </summary>
+Public Class DialogCloser
+    Implements IDisposable
+
+    Public ReadOnly Seen As New List(Of String)
+    Private ReadOnly keep As New List(Of Form)
+    Private WithEvents timer As New Timer With {.Interval = 50}
+
+    Public Sub New(ParamArray keepOpen As Form())
+        keep.AddRange(keepOpen)
+        timer.Start()
+    End Sub
+
+    Private Sub timer_Tick(sender As Object, e As EventArgs) Handles timer.Tick
+        For Each f In Application.OpenForms.Cast(Of Form).ToList()
+            If keep.Contains(f) OrElse Not f.Visible OrElse Not f.Modal Then Continue For
+            Dim message = f.GetType().GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance)?.GetValue(f)
+            Seen.Add(f.GetType().Name & "|" & f.Text & "|" & message)
+            f.Close()
+        Next
+    End Sub
+
+    Public Function Saw(text As String) As Boolean
+        Return Seen.Any(Function(s) s.Contains(text))
+    End Function
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        timer.Stop()
+        timer.Dispose()
+    End Sub
+End Class
+
+''' <summary>Starts the main window as the program does, with fresh default forms.</summary>
+Public Module App
+    Public ReadOnly StartupDir As String = System.Windows.Forms.Application.StartupPath
+
+    Public Sub ResetForms()
+        For Each f In Application.OpenForms.Cast(Of Form).ToList()
+            f.Dispose()
+        Next
+        MyProject.Forms.Form1 = Nothing
+        MyProject.Forms.Base_station_frm = Nothing
+        MyProject.Forms.CS_form = Nothing
+        MyProject.Forms.Projections_form = Nothing
+        MyProject.Forms.datum_form = Nothing
+        MyProject.Forms.Camera_form = Nothing
+        MyProject.Forms.Form2 = Nothing
+    End Sub
+
+    ''' <summary>Shows Form1 so that Form1_Load runs, closing the dialogs it opens.</summary>
+    Public Function StartForm1(closer As DialogCloser) As Form1
+        ResetForms()
+        Dim main = MyProject.Forms.Form1
+        Try
+            main.Show()
+            Application.DoEvents()
+        Catch ex As ObjectDisposedException
+            ' Start-up closed the main window itself, as a refused licence or trial does.
+        End Try
+        Return main
+    End Function
+
+    Public Sub WriteLaunches(ParamArray daysAgo As Double())
+        Dim now = (Date.Now - New DateTime(1980, 1, 6)).TotalSeconds
+        File.WriteAllLines(Path.Combine(StartupDir, "tr.dat"), daysAgo.Select(Function(d) (now - d * 86400).ToString(Globalization.CultureInfo.InvariantCulture)))
+    End Sub
+
+    Public Sub ClearLicenceFiles()
+        For Each name In {"tr.dat", "k.dat"}
+            File.Delete(Path.Combine(StartupDir, name))
+        Next
+    End Sub
+End Module
+
+''' <summary>
+''' Under dotnet test, Application.StartupPath is the test host's folder, not the program's; the
+''' files that ship beside PhotoPPK.exe are laid there for the tests and taken away after them.
+''' </summary>
+Public Class ProgramFolder
+    Implements IDisposable
+
+    Private ReadOnly laid As New List(Of String)
+
+    Public Sub New()
+        Dim source = AppDomain.CurrentDomain.BaseDirectory
+        For Each file In {"cnts.lst", "def.conf", "ag.conf", Path.Combine("Local_CS", "custom.xml")}
+            Dim target = Path.Combine(StartupDir, file)
+            If IO.File.Exists(target) Then Continue For
+            Directory.CreateDirectory(Path.GetDirectoryName(target))
+            IO.File.Copy(Path.Combine(source, file), target)
+            laid.Add(target)
+        Next
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        For Each file In laid.Concat({Path.Combine(StartupDir, "tr.dat"), Path.Combine(StartupDir, "k.dat")})
+            IO.File.Delete(file)
+        Next
+        If Directory.Exists(Path.Combine(StartupDir, "Local_CS")) AndAlso Not Directory.EnumerateFileSystemEntries(Path.Combine(StartupDir, "Local_CS")).Any Then
+            Directory.Delete(Path.Combine(StartupDir, "Local_CS"))
+        End If
+    End Sub
+End Class
+
+<CollectionDefinition("UI")>
+Public Class UiCollection
+    Implements ICollectionFixture(Of ProgramFolder)
+End Class
