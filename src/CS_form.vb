@@ -1,3 +1,6 @@
+Imports System.Text.RegularExpressions
+Imports DotSpatial.Projections
+
 ''' <summary>The coordinate system dialog: the system that base coordinates are given in, and the geoid for heights.</summary>
 <Global.Microsoft.VisualBasic.CompilerServices.DesignerGenerated()>
 Partial Class CS_form
@@ -177,7 +180,74 @@ Partial Class CS_form
         datum_form.ShowDialog()
     End Sub
 
-    Private Sub Button7_Click(sender As Object, e As EventArgs) Handles Button7.Click
-        DialogResult = System.Windows.Forms.DialogResult.OK
+    Private Sub local_cslist_SelectedIndexChanged(sender As Object, e As EventArgs) Handles local_cslist.SelectedIndexChanged
+        If local_cslist.SelectedIndex >= 0 Then projected_radio.Checked = True
     End Sub
+
+    Private Sub Button7_Click(sender As Object, e As EventArgs) Handles Button7.Click
+        Try
+            apply_cs()
+            DialogResult = System.Windows.Forms.DialogResult.OK
+        Catch ex As Exception
+            MessageBox.Show("The coordinate system could not be set: " & ex.Message, "Warning!")
+        End Try
+    End Sub
+
+    ''' <summary>
+    ''' Sets what the conversions read from the dialog: WGS84, or else the EPSG code, the proj4
+    ''' string, the local system or the projection from the list, the first of them that is filled
+    ''' in; and the geoid shown.
+    ''' </summary>
+    Public Sub apply_cs()
+        Dim name As String = selected_global_proiection.Text
+        Form1.OSTN02 = False
+        Form1.OSTN15 = False
+        If wgs84_radio.Checked Then
+            Form1.Projection = "WGS"
+        ElseIf epsg_text.Text <> "" Then
+            Form1.projections = ProjectionInfo.FromEpsgCode(CInt(epsg_text.Text))
+            Form1.Projection = "EPSG"
+        ElseIf proj4_string_txt.Text <> "" Then
+            name = proj4_string_txt.Text
+            Form1.projections = ProjectionInfo.FromProj4String(name)
+            Form1.Projection = "Proj4"
+        ElseIf local_cslist.SelectedIndex >= 0 Then
+            ' The named grids, as the list entries name them; custom.xml entries are XML, and any
+            ' other entry is a fitted Local_CS system.
+            name = local_cslist.Text
+            Form1.local_projection = name
+            Form1.Projection = If(Form1.custom_xml.Contains(name), "XML", "Local_CS")
+            For Each grid In {"Higgins", "BW66", "Pcg94", "Barron", "WCCS", "Spartanburg", "Harbor", "Tezak", "TTI", "Valmy", "Ontario"}
+                If name.Contains(grid) Then Form1.Projection = grid
+            Next
+            If name = "Belgian Lambert 72" Then Form1.Projection = "BL72"
+            If Form1.Projection = "BW66" And name.EndsWith("South") Then Form1.Projection = "BW66s"
+            Dim zone = Regex.Match(name, "Zone(\d+)")
+            If zone.Success Then Form1.UTM_zone = zone.Groups(1).Value
+        ElseIf name.StartsWith("GDA2020 MGA Zone ") Then
+            Form1.Projection = "GDA2020"
+            Form1.UTM_zone = name.Substring(17)
+        ElseIf name.StartsWith("JapanZone_") Then
+            Form1.Projection = "JGD"
+        Else
+            Form1.OSTN02 = name.EndsWith("National Grid 2002")
+            Form1.OSTN15 = name.EndsWith("National Grid 2015")
+            Form1.projections = find_projection(If(Form1.OSTN02 Or Form1.OSTN15, "BritishNationalGrid", name))
+            Form1.Projection = "Global"
+        End If
+        Form1.Custom_CS = Not wgs84_radio.Checked
+        Form1.is_feet = Form1.Custom_CS And (name.Contains("Feet") Or name.Contains("FTUS") Or name.Contains("ft"))
+        Form1.geoid_name = datum_text.Text
+        Form1.dat_name = Form1.geoid_name
+        Form1.update_labels()
+    End Sub
+
+    ''' <summary>The system of that name among the categories of KnownCoordinateSystems.Projected.</summary>
+    Private Function find_projection(name As String) As ProjectionInfo
+        For Each category In KnownCoordinateSystems.Projected.GetType().GetFields()
+            Dim system = category.FieldType.GetField(name)
+            If system IsNot Nothing Then Return system.GetValue(category.GetValue(KnownCoordinateSystems.Projected))
+        Next
+        Throw New ArgumentException("No projection is chosen.")
+    End Function
 End Class

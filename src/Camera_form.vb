@@ -128,4 +128,8 @@ Partial Class Camera_form
         Me.ResumeLayout(False)
         Me.PerformLayout()
     End Sub
+
+    Private Sub ok_btn_Click(sender As Object, e As EventArgs) Handles ok_btn.Click
+        Form1.update_labels()
+    End Sub
 End Class

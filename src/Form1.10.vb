@@ -108,7 +108,7 @@ Partial Public Class Form1
         Dim minDist(3) As Integer
         Dim minHts(3) As Decimal
         For fff = 0 To 2
-            Dim it = ComputeMinDistance(partialLines)
+            Dim it = ComputeMinDistance(partialLines, pt2)
             minDist(fff) = it.MinDistance
             minHts(fff) = partialLines(it.HtsIndex).split("d")(2)
             ' A point closer than 300 is returned as it is, with no interpolation.
@@ -139,10 +139,9 @@ Partial Public Class Form1
         Return numericString.Length - 1 - numericString.IndexOf(Application.CurrentCulture.NumberFormat.NumberDecimalSeparator)
     End Function
 
-    Private Function ComputeMinDistance(hts As ArrayList) As MinDistanceResult
-        ' Get Min Distance
+    Private Function ComputeMinDistance(hts As ArrayList, mm1 As Double()) As MinDistanceResult
+        ' Get Min Distance from mm1, the point in the same scaled units
         Dim mm(1) As Double
-        Dim mm1(1) As Double
         Dim dmin = 0.0
         Dim minDistance As Integer = 0
         For p = 0 To hts.Count - 1

@@ -49,19 +49,97 @@ Partial Public Class Form1
     Public Sub update_labels()
         CS_form.datum_text.Text = geoid_name
         model_label.Text = Camera_form.cameratype.Text
+        Dim cs As String = CS_form.selected_global_proiection.Text
+        If Projection = "WGS" Then cs = "WGS84"
+        If Projection = "EPSG" Then cs = "EPSG:" & CS_form.epsg_text.Text
+        If Projection = "Proj4" Then cs = CS_form.proj4_string_txt.Text
+        If Not {"WGS", "Global", "GDA2020", "JGD", "EPSG", "Proj4"}.Contains(Projection) Then cs = local_projection
+        With Base_station_frm
+            .coords_label.Text = cs
+            .coord_label_base_station.Text = "(Coordinates are in " & cs & ")"
+            .Height_label.Text = geoid_name
+            .dd.Enabled = Not Custom_CS
+            .DMS.Enabled = Not Custom_CS
+            If Custom_CS Then .dd.Checked = True
+            .Label11.Text = If(Custom_CS, "Northing", "Latitude")
+            .Label10.Text = If(Custom_CS, "Easting", "Longitude")
+        End With
     End Sub
 
-    ''' <summary>Reads a .psf written by Save Settings.</summary>
+    ''' <summary>
+    ''' Reads a .psf written by Save Settings (Projection, Geoid, Camera and Base lines, numbers with
+    ''' ".") and sets the same values back: the coordinate system through the CS dialog's apply, the
+    ''' geoid through define_geoid, the camera dialog and the base coordinates.
+    ''' </summary>
     Public Sub load_settings()
+        OpenFileDialog1.Filter = "Setting File|*.psf"
+        OpenFileDialog1.Title = "Load Settings"
+        If OpenFileDialog1.ShowDialog() <> DialogResult.OK Then Exit Sub
+        Dim num = Function(v As String) If(decimal_char <> ".", v.Replace(".", decimal_char), v)
+        Try
+            For Each line In File.ReadAllLines(OpenFileDialog1.FileName)
+                Dim f = line.Split(",")
+                Dim value = String.Join(",", f.Skip(2))
+                Dim local = f(1) = "Local" Or f(1) = "Local_CS"
+                If f(0) = "Projection" Then
+                    CS_form.projected_radio.Checked = f(1) <> "WGSGG"
+                    CS_form.wgs84_radio.Checked = f(1) = "WGSGG"
+                    CS_form.epsg_text.Text = If(f(1) = "EPSG", value, "")
+                    CS_form.proj4_string_txt.Text = If(f(1) = "Proj4", value, "")
+                    If f(1) = "Projected" Or f(1) = "JGD" Then CS_form.selected_global_proiection.Text = value
+                    If local And Not CS_form.local_cslist.Items.Contains(value) Then CS_form.local_cslist.Items.Add(value)
+                    CS_form.local_cslist.SelectedItem = If(local, value, Nothing)
+                ElseIf f(0) = "Geoid" Then
+                    geoid_name = f(1)
+                    define_geoid()
+                    CS_form.datum_text.Text = geoid_name
+                ElseIf f(0) = "Camera" Then
+                    Camera_form.cameratype.SelectedItem = f(1)
+                    Camera_form.RoverHeight.Text = num(f(2))
+                    Camera_form.groundheight.Text = num(f(3))
+                    Camera_form.lever_x.Text = num(f(4))
+                    Camera_form.lever_y.Text = num(f(5))
+                ElseIf f(0) = "Base" Then
+                    Base_station_frm.N_cs.Text = num(f(1))
+                    Base_station_frm.E_cs.Text = num(f(2))
+                    Base_station_frm.H_cs.Text = num(f(3))
+                    Base_station_frm.BaseHeight.Text = num(f(4))
+                    Base_station_frm.apc_text.Text = num(f(5))
+                End If
+            Next
+            CS_form.apply_cs()
+        Catch ex As Exception
+            MessageBox.Show("The settings file could not be read: " & ex.Message, "Warning!")
+        End Try
     End Sub
 
-    ''' <summary>Reads the local system's fit (Local_CS) or definition (XML) for the conversions.</summary>
+    ''' <summary>
+    ''' Reads the fit of the chosen local system (Local_CS) from Local_CS\NAME.lcs, NAME being
+    ''' local_projection, one "key,values" line each: Proj (proj4 string of the grid it is fitted
+    ''' to, lcs_proj), Units (m or ft), Shift (xshift,yshift), G_L and L_G (six affine parameters
+    ''' a,b,c,d,e,f: x' = a*dx + b*dy + c, y' = d*dx + e*dy + f; grid to local and back) and Z_G_L
+    ''' and Z_L_G (three height plane parameters a,b,c), numbers with ".". XML systems need no fit.
+    ''' </summary>
     Private Sub check_local()
+        If Projection <> "Local_CS" Then Exit Sub
+        For Each line In File.ReadAllLines(Application.StartupPath & "\Local_CS\" & local_projection & ".lcs")
+            Dim f = line.Split(New Char() {","c}, 2)
+            If f(0) = "Proj" Then lcs_proj = f(1)
+            If f(0) = "Units" Then is_feet = f(1).Trim = "ft"
+            If f(0) = "Proj" Or f(0) = "Units" Then Continue For
+            Dim v = f(1).Split(",").Select(Function(x) Double.Parse(x, Globalization.CultureInfo.InvariantCulture)).ToArray()
+            Dim m = MathNet.Numerics.LinearAlgebra.Matrix(Of Double).Build.DenseOfColumnMajor(v.Length, 1, v)
+            If f(0) = "Shift" Then xshift = v(0) : yshift = v(1)
+            If f(0) = "G_L" Then X_G_L = m
+            If f(0) = "Z_G_L" Then Z_G_L = m
+            If f(0) = "L_G" Then X_L_G = m
+            If f(0) = "Z_L_G" Then Z_L_G = m
+        Next
     End Sub
 
-    ''' <summary>The proj4 definition of the chosen custom.xml system.</summary>
+    ''' <summary>The proj4 definition of the chosen custom.xml system (custom_xml holds name, proj pairs).</summary>
     Private Function get_xml() As String
-        Return ""
+        Return custom_xml(custom_xml.IndexOf(local_projection) + 1)
     End Function
 
     Private Function Tezak_to_geo(x As Double, y As Double, z As Double)

@@ -545,6 +545,10 @@ Partial Public Class Form1
                                 lon0 = lon0.Replace(".", decimal_char)
                             End If
                             cmerid = Double.Parse(lon0)
+                            ' The sign is kept aside, so a west longitude such as -915100 decodes
+                            ' as -(91 + 51/60).
+                            Dim sgn As Double = Math.Sign(cmerid)
+                            cmerid = Math.Abs(cmerid)
                             ' Lon0 is read as packed degrees-minutes-seconds. For example, 1475530
                             ' / 10000 gives 147.553; the fraction times 10000, rounded to two
                             ' places, gives 5530, which splits into 55 minutes and 30 seconds, so
@@ -557,13 +561,10 @@ Partial Public Class Form1
                                 r = Math.Round(r, 2, MidpointRounding.AwayFromZero)
                                 Dim r1 As Double = r - Int(r)
                                 Dim str As String
-                                str = r.ToString
-                                ' When minutes are below 10 the product has three digits, for
-                                ' example 530. The leading zero restores the "0530" layout, so the
-                                ' two-character slices still give minutes 05 and seconds 30.
-                                If str.Length = 3 Then
-                                    str = "0" + str
-                                End If
+                                ' The whole part is written with four digits: 530 becomes "0530"
+                                ' and 9 (no minutes, 9 seconds) "0009", so the two-character slices
+                                ' give minutes and seconds.
+                                str = Int(r).ToString("0000")
                                 Dim str1 = str.Substring(0, 2)
                                 Dim str2 = str.Substring(2, 2)
                                 Dim q As Double = Double.Parse(str1)
@@ -573,6 +574,7 @@ Partial Public Class Form1
                                 q1 += r1
                                 cmerid = Int(cmerid) + str1 / 60 + q1 / 3600.0
                             End If
+                            cmerid *= sgn
                         End If
 
                         If line.Contains("Scale") Then
@@ -595,6 +597,8 @@ Partial Public Class Form1
                                 line = line.Replace(".", decimal_char)
                             End If
                             cmp = Double.Parse(line)
+                            Dim sgn As Double = Math.Sign(cmp)
+                            cmp = Math.Abs(cmp)
                             ' Lat0 uses the same packed degrees-minutes-seconds layout and
                             ' decoding as Lon0.
                             cmp /= 10000.0
@@ -604,10 +608,7 @@ Partial Public Class Form1
                                 r = Math.Round(r, 2, MidpointRounding.AwayFromZero)
                                 Dim r1 As Double = r - Int(r)
                                 Dim str As String
-                                str = r.ToString
-                                If str.Length = 3 Then
-                                    str = "0" + str
-                                End If
+                                str = Int(r).ToString("0000")
                                 Dim str1 = str.Substring(0, 2)
                                 Dim str2 = str.Substring(2, 2)
                                 Dim q As Double = Double.Parse(str1)
@@ -615,6 +616,7 @@ Partial Public Class Form1
                                 q1 += r1
                                 cmp = Int(cmp) + str1 / 60 + q1 / 3600.0
                             End If
+                            cmp *= sgn
                         End If
                         If line.Contains("East0") Then
                             line = line.Replace("<", ",")

@@ -54,7 +54,7 @@ Partial Public Class Form1
     ''' </summary>
     Public Shared cnt As Integer
     Public folder_path As String
-    Public Shared Projection As String
+    Public Shared Projection As String = "WGS"
     Public Shared UTM_zone As Integer
     Private mrk_file As String
     Public t_end As Date

@@ -39,7 +39,7 @@ Partial Public Class Form1
 
     Public Shared photo_ori As New ArrayList
     Public Shared is_geotagged As Boolean
-    Public Shared dat_name As String
+    Public Shared dat_name As String = "Ellipsoid"
 
     Friend WithEvents PictureBox1 As System.Windows.Forms.PictureBox
     Friend WithEvents AircraftLog As System.Windows.Forms.TextBox

@@ -34,7 +34,7 @@ Partial Public Class Form1
     Private marks_offset As New ArrayList
     Private max_images As Integer
     Public cversion As Double
-    Public Shared geoid_name As String
+    Public Shared geoid_name As String = "Ellipsoid"
     Public Shared leap_sec As Double
     Public Shared is_nav As Boolean
     Public Shared trial As Boolean
@@ -517,8 +517,8 @@ Partial Public Class Form1
                     End If
                     If Not zip_extracted Then
                         GeoidDownloader.Download(geoid_url, geoid_dir)
-                        If GeoidDownloader.ShowDialog() = DialogResult.Cancel Or DialogResult = DialogResult.Abort Then
-                            ' Cancelling the download falls back to ellipsoidal heights.
+                        If GeoidDownloader.ShowDialog() = DialogResult.Cancel Or GeoidDownloader.DialogResult = DialogResult.Abort Then
+                            ' Cancelling or failing the download falls back to ellipsoidal heights.
                             geoid_name = "Ellipsoid"
                             CS_form.datum_text.Text = "Ellipsoid"
                         End If

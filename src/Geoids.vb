@@ -1,7 +1,8 @@
 ''' <summary>
 ''' Grid facts of the geoid files under Geoids\, as interpolate_geoid reads them: each file holds
 ''' "longitude,latitude,height" lines column by column, Rows entries per longitude step, from the
-''' west edge and the north edge, in chunks of 200000 lines.
+''' west edge and the north edge, in chunks of 200000 lines. EGM96 is made at build from
+''' proj-data's GTX grid (stubs/GeoidGrid), whose null value -88.8888 marks no data.
 ''' </summary>
 Public Class GeoidInfo
     Public Name As String
@@ -20,7 +21,7 @@ End Class
 
 Public Module Geoids
     Public ReadOnly Known As GeoidInfo() = {
-        New GeoidInfo With {.Name = "EGM96", .Res = 0.25, .Rows = 721, .WestMostLongitude = -180, .EastMostLongitude = 180, .NorthMostLatitude = 90}
+        New GeoidInfo With {.Name = "EGM96", .Res = 0.25, .Rows = 721, .WestMostLongitude = -180, .EastMostLongitude = 180, .NorthMostLatitude = 90, .NoDataValue = -88.8888}
     }
 
     Public Function FindGeoid(name As String) As GeoidInfo

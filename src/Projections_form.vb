@@ -36,4 +36,15 @@ Partial Class Projections_form
         Me.ResumeLayout(False)
         Me.PerformLayout()
     End Sub
+
+    ' The chosen system goes into the coordinate system dialog, which finds it in
+    ' KnownCoordinateSystems when it is applied; the other ways of giving a system are cleared.
+    Private Sub ok_btn_Click(sender As Object, e As EventArgs) Handles ok_btn.Click
+        If projected_list.SelectedNode Is Nothing OrElse projected_list.SelectedNode.Parent Is Nothing Then Exit Sub
+        CS_form.selected_global_proiection.Text = projected_list.SelectedNode.Text
+        CS_form.projected_radio.Checked = True
+        CS_form.local_cslist.SelectedIndex = -1
+        CS_form.epsg_text.Text = ""
+        CS_form.proj4_string_txt.Text = ""
+    End Sub
 End Class

@@ -36,4 +36,15 @@ Partial Class datum_form
         Me.ResumeLayout(False)
         Me.PerformLayout()
     End Sub
+
+    ' A geoid model is made ready (extracted, or fetched when it is not bundled) as soon as it is
+    ' chosen; the first entry means ellipsoid heights.
+    Private Sub ok_btn_Click(sender As Object, e As EventArgs) Handles ok_btn.Click
+        Dim node = geoid_list.SelectedNode
+        If node Is Nothing OrElse (node.Parent Is Nothing And node.Nodes.Count > 0) Then Exit Sub
+        Form1.geoid_name = If(node.Parent Is Nothing, "Ellipsoid", node.Text)
+        Form1.define_geoid()
+        Form1.dat_name = Form1.geoid_name
+        Form1.update_labels()
+    End Sub
 End Class

@@ -125,6 +125,23 @@ Namespace DotSpatial.Projections
             Return p
         End Function
 
+        ''' <summary>The EPSG codes whose definition follows from the code itself: 4326, and UTM zones on WGS84
+        ''' (326zz north, 327zz south), NAD83 (269zz), ETRS89 (258zz), GDA94 MGA (283zz) and GDA2020 MGA (78zz).</summary>
+        Public Shared Function FromEpsgCode(code As Integer) As ProjectionInfo
+            Dim zone = code Mod 100, datum As String
+            Select Case code
+                Case 4326 : Return FromProj4String("+proj=longlat +datum=WGS84 +no_defs")
+                Case 32601 To 32660, 32701 To 32760 : datum = If(code > 32700, "+south ", "") & "+datum=WGS84"
+                Case 26901 To 26923 : datum = "+datum=NAD83"
+                Case 25828 To 25838 : datum = "+ellps=GRS80 +towgs84=0,0,0,0,0,0,0"
+                Case 28348 To 28358, 7846 To 7859 : datum = "+south +ellps=GRS80 +towgs84=0,0,0,0,0,0,0"
+                Case Else : Throw New NotSupportedException("EPSG:" & code)
+            End Select
+            Dim info = FromProj4String("+proj=utm +zone=" & zone & " " & datum & " +units=m +no_defs")
+            info.Name = "EPSG:" & code
+            Return info
+        End Function
+
         Private Shared ReadOnly Cache As New Dictionary(Of String, PT.MathTransform())
 
         ''' <summary>ProjNET's map projection for this system on its own datum: (0) degrees -> metres, (1) metres -> degrees.
