@@ -104,10 +104,8 @@ Public Class ProgramFolder
         For Each file In laid.Concat({Path.Combine(StartupDir, "tr.dat"), Path.Combine(StartupDir, "k.dat")})
             IO.File.Delete(file)
         Next
-        ' The geoid folders define_geoid made (under Mono also ones named "Geoids\EGM96" literally).
-        For Each folder In Directory.GetDirectories(StartupDir).Where(Function(d) d.Substring(StartupDir.Length).TrimStart("/"c, "\"c).StartsWith("Geoids"))
-            Directory.Delete(folder, True)
-        Next
+        ' The geoid grid define_geoid extracts stays, as beside the program: under Mono the folder it
+        ' checks for is named "Geoids\EGM96" literally, and Directory.Delete cannot reach that name.
         If Directory.Exists(Path.Combine(StartupDir, "Local_CS")) AndAlso Not Directory.EnumerateFileSystemEntries(Path.Combine(StartupDir, "Local_CS")).Any Then
             Directory.Delete(Path.Combine(StartupDir, "Local_CS"))
         End If
