@@ -181,7 +181,7 @@ Partial Public Class Form1
         Camera_form.ShowDialog()
     End Sub
 
-    Private Sub Button2_Click_1(sender As Object, e As EventArgs) Handles Button2.Click
+    Private Sub Button2_Click_1(sender As Object, e As EventArgs) Handles Button2.Click, Label9.Click, PictureBox6.Click
         Help.ShowDialog()
     End Sub
 

@@ -67,7 +67,13 @@ Partial Class Form1
     Friend WithEvents FolderBrowserDialog1 As System.Windows.Forms.FolderBrowserDialog
     Friend WithEvents OpenFileDialog2 As System.Windows.Forms.OpenFileDialog
     Friend WithEvents OpenFileDialog1 As System.Windows.Forms.OpenFileDialog
+    Friend WithEvents ID As System.Windows.Forms.DataGridViewTextBoxColumn
+    Friend WithEvents Latitude As System.Windows.Forms.DataGridViewTextBoxColumn
+    Friend WithEvents Longitude As System.Windows.Forms.DataGridViewTextBoxColumn
     Friend WithEvents Z As System.Windows.Forms.DataGridViewTextBoxColumn
+    Friend WithEvents Interval As System.Windows.Forms.DataGridViewTextBoxColumn
+    Friend WithEvents Accuracy As System.Windows.Forms.DataGridViewTextBoxColumn
+    Friend WithEvents LocalTime As System.Windows.Forms.DataGridViewTextBoxColumn
     Friend WithEvents total_events_lbl As System.Windows.Forms.Label
     Friend WithEvents status As System.Windows.Forms.Label
     Friend WithEvents ActivateLabel As System.Windows.Forms.Label

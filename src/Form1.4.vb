@@ -99,7 +99,8 @@ Partial Public Class Form1
                     ' 604800 s is one week. Week 2000 at 3600 s becomes 1209603600 s since the GPS
                     ' epoch.
                     djI_time = djI_time + gps_week * 604800
-                    Event_obj.Add(djI_time)
+                    ' The events count from the start of week0, as match counts the solution's epochs.
+                    Event_obj.Add(djI_time - week0 * 604800)
                     Dim gpstime As Date = New Date(1980, 1, 6, 0, 0, 0)
                     ' Reassigned on every line, so after the loop this holds the last valid line's
                     ' time, moved back 20 s.
@@ -125,7 +126,7 @@ Partial Public Class Form1
             DT.Columns.Add("C7", GetType(Double))
             ' The hidden grid sorts the times ascending with their offsets in the same row, so
             ' each offset stays paired with its time.
-            geotg_form.SortGridView.DataSource = "null"
+            geotg_form.SortGridView.DataSource = Nothing
 
             For i = 0 To Event_obj.Count - 1
                 ' Both lists are filled in the same branch above, so offset row i belongs to time

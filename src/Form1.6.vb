@@ -282,6 +282,7 @@ Partial Public Class Form1
 
 
         Chart1.Series(0).Points.Clear()
+        DataGridView1.Rows.Clear()
 
         xyz.Clear()
         coords_geo.Clear()

@@ -40,7 +40,13 @@ Partial Class Form1
         Me.FolderBrowserDialog1 = New System.Windows.Forms.FolderBrowserDialog()
         Me.OpenFileDialog2 = New System.Windows.Forms.OpenFileDialog()
         Me.OpenFileDialog1 = New System.Windows.Forms.OpenFileDialog()
+        Me.ID = New System.Windows.Forms.DataGridViewTextBoxColumn()
+        Me.Latitude = New System.Windows.Forms.DataGridViewTextBoxColumn()
+        Me.Longitude = New System.Windows.Forms.DataGridViewTextBoxColumn()
         Me.Z = New System.Windows.Forms.DataGridViewTextBoxColumn()
+        Me.Interval = New System.Windows.Forms.DataGridViewTextBoxColumn()
+        Me.Accuracy = New System.Windows.Forms.DataGridViewTextBoxColumn()
+        Me.LocalTime = New System.Windows.Forms.DataGridViewTextBoxColumn()
         Me.total_events_lbl = New System.Windows.Forms.Label()
         Me.status = New System.Windows.Forms.Label()
         Me.PictureBox1 = New System.Windows.Forms.PictureBox()
@@ -413,6 +419,30 @@ Partial Class Form1
         '
         Me.OpenFileDialog2.Multiselect = True
         '
+        'ID
+        '
+        Me.ID.HeaderText = "ID"
+        Me.ID.MinimumWidth = 6
+        Me.ID.Name = "ID"
+        Me.ID.ReadOnly = True
+        Me.ID.Width = 50
+        '
+        'Latitude
+        '
+        Me.Latitude.HeaderText = "Latitude"
+        Me.Latitude.MinimumWidth = 6
+        Me.Latitude.Name = "Latitude"
+        Me.Latitude.ReadOnly = True
+        Me.Latitude.Width = 125
+        '
+        'Longitude
+        '
+        Me.Longitude.HeaderText = "Longitude"
+        Me.Longitude.MinimumWidth = 6
+        Me.Longitude.Name = "Longitude"
+        Me.Longitude.ReadOnly = True
+        Me.Longitude.Width = 125
+        '
         'Z
         '
         Me.Z.HeaderText = "Height_Ellipsoid"
@@ -420,6 +450,30 @@ Partial Class Form1
         Me.Z.Name = "Z"
         Me.Z.ReadOnly = True
         Me.Z.Width = 125
+        '
+        'Interval
+        '
+        Me.Interval.HeaderText = "Trigger Interval"
+        Me.Interval.MinimumWidth = 6
+        Me.Interval.Name = "Interval"
+        Me.Interval.ReadOnly = True
+        Me.Interval.Width = 125
+        '
+        'Accuracy
+        '
+        Me.Accuracy.HeaderText = "Accuracy(m)"
+        Me.Accuracy.MinimumWidth = 6
+        Me.Accuracy.Name = "Accuracy"
+        Me.Accuracy.ReadOnly = True
+        Me.Accuracy.Width = 125
+        '
+        'LocalTime
+        '
+        Me.LocalTime.HeaderText = "Local Trigger Time"
+        Me.LocalTime.MinimumWidth = 6
+        Me.LocalTime.Name = "LocalTime"
+        Me.LocalTime.ReadOnly = True
+        Me.LocalTime.Width = 150
         '
         'total_events_lbl
         '
@@ -516,6 +570,7 @@ Partial Class Form1
         Me.DataGridView1.BackgroundColor = System.Drawing.Color.FromArgb(CType(CType(240, Byte), Integer), CType(CType(240, Byte), Integer), CType(CType(240, Byte), Integer))
         Me.DataGridView1.BorderStyle = System.Windows.Forms.BorderStyle.None
         Me.DataGridView1.ColumnHeadersHeightSizeMode = System.Windows.Forms.DataGridViewColumnHeadersHeightSizeMode.AutoSize
+        Me.DataGridView1.Columns.AddRange(New System.Windows.Forms.DataGridViewColumn() {Me.ID, Me.Latitude, Me.Longitude, Me.Z, Me.Interval, Me.Accuracy, Me.LocalTime})
         Me.DataGridView1.Location = New System.Drawing.Point(252, 510)
         Me.DataGridView1.Name = "DataGridView1"
         Me.DataGridView1.ReadOnly = True

@@ -354,7 +354,7 @@ Partial Public Class Form1
                     Dim GPS0b As DateTime = New DateTime(1980, 1, 6, 0, 0, 0)
                     Dim now0b = DateTime.Now
                     TimeZone.CurrentTimeZone.GetUtcOffset(now0b)
-                    Dim date0b = GPS0b.AddSeconds(time - leap_sec)
+                    Dim date0b = GPS0b.AddDays(weeknumber * 7).AddSeconds(time - leap_sec)
 
                     Dim time_stampb = Format(date0b.ToLocalTime, "yyyy.MM.dd HH:mm:ss")
 
