@@ -90,7 +90,7 @@ Public Class ProgramFolder
 
     Public Sub New()
         Dim source = AppDomain.CurrentDomain.BaseDirectory
-        For Each file In {"cnts.lst", "def.conf", "ag.conf", Path.Combine("Local_CS", "custom.xml"), Path.Combine("Geoids", "EGM96.zip")}
+        For Each file In {"cnts.lst", "def.conf", "ag.conf", Path.Combine("Local_CS", "custom.xml"), Path.Combine("Geoids", "EGM96.zip"), Path.Combine("bin", "rnx2rtkp.exe"), Path.Combine("bin", "convbin.exe")}
             Dim target = Path.Combine(StartupDir, file)
             If IO.File.Exists(target) Then Continue For
             Directory.CreateDirectory(Path.GetDirectoryName(target))
@@ -106,9 +106,11 @@ Public Class ProgramFolder
         Next
         ' The geoid grid define_geoid extracts stays, as beside the program: under Mono the folder it
         ' checks for is named "Geoids\EGM96" literally, and Directory.Delete cannot reach that name.
-        If Directory.Exists(Path.Combine(StartupDir, "Local_CS")) AndAlso Not Directory.EnumerateFileSystemEntries(Path.Combine(StartupDir, "Local_CS")).Any Then
-            Directory.Delete(Path.Combine(StartupDir, "Local_CS"))
-        End If
+        For Each folder In {"Local_CS", "bin"}
+            If Directory.Exists(Path.Combine(StartupDir, folder)) AndAlso Not Directory.EnumerateFileSystemEntries(Path.Combine(StartupDir, folder)).Any Then
+                Directory.Delete(Path.Combine(StartupDir, folder))
+            End If
+        Next
         Environment.CurrentDirectory = workDir
     End Sub
 End Class
