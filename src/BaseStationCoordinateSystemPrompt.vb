@@ -48,11 +48,13 @@ Partial Class BaseStationCoordinateSystemPrompt
         Me.PerformLayout()
     End Sub
 
+    ' Where rnx_header_wgs found the base; rnx_hdr_projected asks without them, so the message
+    ' does not show them.
     Public Latitude As Double
     Public Longitude As Double
 
     Private Sub BaseStationCoordinateSystemPrompt_Load(sender As Object, e As EventArgs) Handles MyBase.Load
-        message_label.Text = String.Format("The base station ({0:0.000000}, {1:0.000000}) is in Australia. Are the RINEX header coordinates in GDA2020 or GDA94?", Latitude, Longitude)
+        message_label.Text = "The base station is in Australia. Are the RINEX header coordinates in GDA2020 or GDA94?"
     End Sub
 
     Private Sub answer_Click(sender As Object, e As EventArgs) Handles yes_btn.Click, no_btn.Click

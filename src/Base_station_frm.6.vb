@@ -401,7 +401,7 @@ Partial Public Class Base_station_frm
                 Dim rnxfName = Path.GetFileNameWithoutExtension(OpenFileDialog1.FileName)
                 Dim rnxpath = Path.GetDirectoryName(Path.GetFullPath(OpenFileDialog1.FileName))
                 Dim crx = "bin\crx2rnx.exe " & Chr(34) & rnxfile & Chr(34)
-                If FileHelper.FileExists(rnxpath, $"{Regex.Escape(rnxfName)}\.\d{2}o") = True Then
+                If FileHelper.FileExists(rnxpath, $"{Regex.Escape(rnxfName)}\.\d{{2}}o") = False Then
                     Button1.Text = "Converting..."
                     Button1.Enabled = False
                     CreateObject("Wscript.shell").Run(crx, 0, True)
@@ -437,7 +437,7 @@ Partial Public Class Base_station_frm
                 Dim ubx = "bin\convbin.exe " & Chr(34) & rnxfile & Chr(34) & " -v 3.03 -r ubx -ol -os -od -oi"
                 ' Conversion is skipped when a sibling "<name>.NNo" file already exists in the
                 ' same folder.
-                If FileHelper.FileExists(rnxpath, $"{Regex.Escape(rnxfName)}\.\d{2}o") = False Then
+                If FileHelper.FileExists(rnxpath, $"{Regex.Escape(rnxfName)}\.\d{{2}}o") = False Then
                     ubx2rnx.Text = "Converting..."
                     ubx2rnx.Enabled = False
                     CreateObject("Wscript.shell").Run(ubx, 0, True)

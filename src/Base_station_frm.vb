@@ -469,7 +469,7 @@ Partial Public Class Base_station_frm
                 If My.Computer.FileSystem.FileExists(ufile.Substring(0, ufile.Length - 1) & "n") Then
                     ' Passes both *.*n and *.*g wildcards, which are the RINEX 2 GPS and GLONASS
                     ' navigation extensions.
-                    Form1.nav_rinex = Chr(34) & ufile.Substring(0, ufile.Length - ufile.Split("\").Last.Length) & "*.*n" & Chr(34) & " " & Chr(34) & ufile.Substring(0, ufile.Length - ufile.Split("\").Last.Length) & "*.*g" & Chr(34)
+                    Form1.nav_rinex = Chr(34) & ufile.Substring(0, ufile.Length - Path.GetFileName(ufile).Length) & "*.*n" & Chr(34) & " " & Chr(34) & ufile.Substring(0, ufile.Length - Path.GetFileName(ufile).Length) & "*.*g" & Chr(34)
                     Form1.is_nav = True
                 Else
                     Form1.nav_rinex = ""
@@ -542,7 +542,7 @@ Partial Public Class Base_station_frm
 
                 If navfileexists Then
                     ' For C:\b\x.21o and a flight in 2021, this gives "C:\b\*.21n" "C:\b\*.21g".
-                    Form1.nav_rinex = Chr(34) & ufile.Substring(0, ufile.Length - ufile.Split("\").Last.Length) & search1 & "n" & Chr(34) & " " & Chr(34) & ufile.Substring(0, ufile.Length - ufile.Split("\").Last.Length) & search1 & "g" & Chr(34)
+                    Form1.nav_rinex = Chr(34) & ufile.Substring(0, ufile.Length - Path.GetFileName(ufile).Length) & search1 & "n" & Chr(34) & " " & Chr(34) & ufile.Substring(0, ufile.Length - Path.GetFileName(ufile).Length) & search1 & "g" & Chr(34)
 
                     Form1.is_nav = True
 

@@ -543,8 +543,7 @@ Partial Public Class Form1
         NewPoint = to_ecef(lon, lat, 0)
         EllipsoidH = Math.Sqrt((NewPoint(0) * NewPoint(0)) + (NewPoint(1) * NewPoint(1)) + (NewPoint(2) * NewPoint(2)))
         EllipsoidH = Math.Sqrt((x * x) + (y * y) + (z * z)) - EllipsoidH
-        ' Pi to eight decimals, so the degree values carry that precision.
-        Const OUT_PI As Double = 3.14159265
+        Const OUT_PI As Double = Math.PI
         result.Add(lon * 180 / (OUT_PI))
         result.Add(lat * 180 / (OUT_PI))
         result.Add(EllipsoidH)

@@ -416,6 +416,9 @@ Namespace System.Windows.Forms.DataVisualization.Charting
                 Next
             Next
             If minX > maxX Then minX = 0 : maxX = 1 : minY = 0 : maxY = 1
+            ' An axis that starts from zero (the default) takes zero into its range.
+            If area.AxisX.IsStartedFromZero Then minX = Math.Min(minX, 0) : maxX = Math.Max(maxX, 0)
+            If area.AxisY.IsStartedFromZero Then minY = Math.Min(minY, 0) : maxY = Math.Max(maxY, 0)
             If maxX - minX <= 0 Then minX -= 1 : maxX += 1
             If maxY - minY <= 0 Then minY -= 1 : maxY += 1
             Dim mx = (maxX - minX) * 0.05, my = (maxY - minY) * 0.05

@@ -79,35 +79,111 @@ End Module
 
 ''' <summary>
 ''' Under dotnet test, Application.StartupPath is the test host's folder, not the program's; the
-''' files that ship beside PhotoPPK.exe are laid there for the tests and taken away after them.
+''' files that ship beside PhotoPPK.exe are laid there for the tests and taken away after them,
+''' and it is the working directory, as when the program is started from its folder.
 ''' </summary>
 Public Class ProgramFolder
     Implements IDisposable
 
     Private ReadOnly laid As New List(Of String)
+    Private ReadOnly workDir As String = Environment.CurrentDirectory
 
     Public Sub New()
         Dim source = AppDomain.CurrentDomain.BaseDirectory
-        For Each file In {"cnts.lst", "def.conf", "ag.conf", Path.Combine("Local_CS", "custom.xml")}
+        For Each file In {"cnts.lst", "def.conf", "ag.conf", "antennas.csv", Path.Combine("Local_CS", "custom.xml"), Path.Combine("bin", "convbin.exe"), Path.Combine("bin", "crx2rnx.exe"), Path.Combine("bin", "rnx2rtkp.exe")}
             Dim target = Path.Combine(StartupDir, file)
             If IO.File.Exists(target) Then Continue For
             Directory.CreateDirectory(Path.GetDirectoryName(target))
             IO.File.Copy(Path.Combine(source, file), target)
             laid.Add(target)
         Next
+        Environment.CurrentDirectory = StartupDir
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
         For Each file In laid.Concat({Path.Combine(StartupDir, "tr.dat"), Path.Combine(StartupDir, "k.dat")})
             IO.File.Delete(file)
         Next
-        If Directory.Exists(Path.Combine(StartupDir, "Local_CS")) AndAlso Not Directory.EnumerateFileSystemEntries(Path.Combine(StartupDir, "Local_CS")).Any Then
-            Directory.Delete(Path.Combine(StartupDir, "Local_CS"))
-        End If
+        For Each folder In {"Local_CS", "bin"}
+            If Directory.Exists(Path.Combine(StartupDir, folder)) AndAlso Not Directory.EnumerateFileSystemEntries(Path.Combine(StartupDir, folder)).Any Then
+                Directory.Delete(Path.Combine(StartupDir, folder))
+            End If
+        Next
+        Environment.CurrentDirectory = workDir
     End Sub
 End Class
 
 <CollectionDefinition("UI")>
 Public Class UiCollection
     Implements ICollectionFixture(Of ProgramFolder)
+End Class
+
+''' <summary>
+''' Answers the next showing of a file dialog as a user does: types the file names into its name
+''' box (each quoted when there are several) and presses its Open button. Form is the dialog's
+''' window, for DialogCloser to leave open.
+''' </summary>
+Public Class FileAnswer
+    Implements IDisposable
+
+    Public ReadOnly Form As Form
+    Private ReadOnly dialog As FileDialog
+    Private ReadOnly names As String
+    Private WithEvents timer As New Timer With {.Interval = 50}
+
+    Public Sub New(dialog As FileDialog, ParamArray files As String())
+        Me.dialog = dialog
+        Form = Field("form")
+        names = If(files.Length = 1, files(0), String.Join(" ", files.Select(Function(f) """" & f & """")))
+        timer.Start()
+    End Sub
+
+    Private Function Field(name As String) As Object
+        Return GetType(FileDialog).GetField(name, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(dialog)
+    End Function
+
+    Private Sub timer_Tick(sender As Object, e As EventArgs) Handles timer.Tick
+        If Not Form.Visible Then Return
+        timer.Stop()
+        CType(Field("fileNameComboBox"), ComboBox).Text = names
+        CType(Field("openSaveButton"), Button).PerformClick()
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        timer.Dispose()
+    End Sub
+End Class
+
+''' <summary>
+''' Takes a user's steps in a modal dialog once it shows (a hidden dialog's buttons do not click),
+''' then closes the dialog if the steps left it open. A step that throws is kept in Failure.
+''' </summary>
+Public Class InDialog
+    Implements IDisposable
+
+    Public Failure As Exception
+    Private ReadOnly dialog As Form
+    Private ReadOnly steps As Action
+    Private WithEvents timer As New Timer With {.Interval = 50}
+
+    Public Sub New(dialog As Form, steps As Action)
+        Me.dialog = dialog
+        Me.steps = steps
+        timer.Start()
+    End Sub
+
+    Private Sub timer_Tick(sender As Object, e As EventArgs) Handles timer.Tick
+        If Not dialog.Visible Then Return
+        timer.Stop()
+        Try
+            steps()
+        Catch ex As Exception
+            Failure = ex
+        End Try
+        If dialog.Visible Then dialog.Close()
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        timer.Dispose()
+    End Sub
 End Class
