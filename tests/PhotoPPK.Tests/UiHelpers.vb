@@ -90,7 +90,7 @@ Public Class ProgramFolder
 
     Public Sub New()
         Dim source = AppDomain.CurrentDomain.BaseDirectory
-        For Each file In {"cnts.lst", "def.conf", "ag.conf", Path.Combine("Local_CS", "custom.xml"), Path.Combine("Geoids", "EGM96.zip"), Path.Combine("bin", "rnx2rtkp.exe"), Path.Combine("bin", "convbin.exe")}
+        For Each file In {"cnts.lst", "def.conf", "ag.conf", "antennas.csv", Path.Combine("Local_CS", "custom.xml"), Path.Combine("Geoids", "EGM96.zip"), Path.Combine("bin", "rnx2rtkp.exe"), Path.Combine("bin", "convbin.exe"), Path.Combine("bin", "crx2rnx.exe")}
             Dim target = Path.Combine(StartupDir, file)
             If IO.File.Exists(target) Then Continue For
             Directory.CreateDirectory(Path.GetDirectoryName(target))
