@@ -10,7 +10,7 @@ Partial Public Class Form1
 
     Friend WithEvents ProgressBar1 As System.Windows.Forms.ProgressBar
 
-    Private Sub geotag_with_wgs()
+    Public Sub geotag_with_wgs()
         Dim sw As StreamWriter = My.Computer.FileSystem.OpenTextFileWriter("tmp.txt", False)
         sw.WriteLine("SourceFile,XMP:GPSLatitude,XMP:GPSLongitude,XMP:GPSALtitude")
         Dim k As Integer = 0
@@ -145,9 +145,9 @@ Partial Public Class Form1
             ' Photos are sorted by write time. The i-th photo is paired with the i-th GPS event,
             ' which is why a count mismatch below aborts. TIFF files are used only when the folder
             ' has no JPG.
-            Dim files = dir.GetFiles("*.jpg").OrderBy(Function(x) x.LastWriteTime).ToArray()
+            Dim files = dir.GetFiles().Where(Function(x) x.Extension.ToLower = ".jpg").OrderBy(Function(x) x.LastWriteTime).ToArray()
             If files.Count() = 0 Then
-                files = dir.GetFiles("*.tif").OrderBy(Function(x) x.LastWriteTime).ToArray()
+                files = dir.GetFiles().Where(Function(x) x.Extension.ToLower = ".tif").OrderBy(Function(x) x.LastWriteTime).ToArray()
                 If files.Count() = 0 Then
                     MessageBox.Show("No image file found in : " + path + "  please try again")
                     Exit Sub
@@ -155,7 +155,7 @@ Partial Public Class Form1
             End If
             ProgressBar1.Visible = True
             ProgressBar1.Maximum = files.Count
-            Dim file_to_read As String = path + "\" + files(0).ToString
+            Dim file_to_read As String = path + "\" + files(0).Name
             ExifToolIO.Cmd("-s -s -s -xmp:Make", True)
             Dim maker = ExifToolIO.Execute(file_to_read, 0)
             maker = maker.Replace(vbNewLine, "")
@@ -196,11 +196,11 @@ Partial Public Class Form1
                     Exit Sub
                 End If
                 dji(files, path, camera_maker)
+            Else
+                dj = 0
+                MessageBox.Show("Non-DJI photos are not supported")
+                open_folder.BackgroundImage = My.Resources.btn
             End If
-        Else
-            dj = 0
-            MessageBox.Show("Non-DJI photos are not supported")
-            open_folder.BackgroundImage = My.Resources.btn
         End If
     End Sub
     Private Sub OpenBase_Click_1(sender As Object, e As EventArgs)

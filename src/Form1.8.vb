@@ -283,7 +283,7 @@ Partial Public Class Form1
         Else
             start = 0
         End If
-        Dim first_img As String = folder + "\" + orderedfiles(start).ToString
+        Dim first_img As String = folder + "\" + orderedfiles(start).Name
         ' Seconds since 1980-01-06 plus leap_sec, divided by 604800 seconds per week, give a
         ' fractional week; e.g. 1,000,018 s is week 1, second 395218. first_meter is that
         ' second-of-week minus ts(start), the clock offset for the reference photo. Assigning to
@@ -296,9 +296,9 @@ Partial Public Class Form1
         ' Columns are file name, seconds since 1980-01-06 by the camera clock, yaw, pitch and
         ' roll.
         Dim dt As New DataTable : dt.Columns.Add("C1", GetType(System.String)) : dt.Columns.Add("C2", GetType(System.Double)) : dt.Columns.Add("C3", GetType(System.Double)) : dt.Columns.Add("C4", GetType(System.Double)) : dt.Columns.Add("C5", GetType(System.Double))
-        geotg_form.SortGridView.DataSource = "null"
+        geotg_form.SortGridView.DataSource = Nothing
         For Each fr As Object In orderedfiles
-            Dim fullpath As String = folder + "\" + fr.ToString : ExifToolIO.Cmd("-T -ExifIFD:DateTimeOriginal", True) : Dim time As String = ExifToolIO.Execute(fullpath, 0)
+            Dim fullpath As String = folder + "\" + fr.Name : ExifToolIO.Cmd("-T -ExifIFD:DateTimeOriginal", True) : Dim time As String = ExifToolIO.Execute(fullpath, 0)
             Dim ts As String : Dim a As String : Dim b As String
             ' Autel photos store attitude under Roll/Pitch/Yaw XMP tags, others under
             ' Flight*Degree tags. This local ts hides the ts field inside the loop.
@@ -306,7 +306,7 @@ Partial Public Class Form1
             ExifToolIO.Cmd("-s -s -s -xmp:" + ts, True) : Dim froll0 As String = ExifToolIO.Execute(fullpath, 0) : froll = froll0.Replace(vbCrLf, "")
             ExifToolIO.Cmd("-s -s -s -xmp:" + a, True) : Dim fpitch0 As String = ExifToolIO.Execute(fullpath, 0) : fpitch = fpitch0.Replace(vbCrLf, "")
             ExifToolIO.Cmd("-s -s -s -xmp:" + b, True) : Dim fyaw0 As String = ExifToolIO.Execute(fullpath, 0) : fyaw = fyaw0.Replace(vbCrLf, "")
-            Dim ts0 As Double = (CDate(Format(DateTime.ParseExact(time.Replace(vbCrLf, ""), "yyyy:M:d HH:mm:ss", DateTimeFormatInfo.InvariantInfo), "yyyy.MM.dd HH:mm:ss")) - o_epoch).TotalSeconds : dt.Rows.Add(New Object() {fr.ToString, ts0, fyaw, fpitch, froll}) : ProgressBar1.Value += 1 : count += 1
+            Dim ts0 As Double = (CDate(Format(DateTime.ParseExact(time.Replace(vbCrLf, ""), "yyyy:M:d HH:mm:ss", DateTimeFormatInfo.InvariantInfo), "yyyy.MM.dd HH:mm:ss")) - o_epoch).TotalSeconds : dt.Rows.Add(New Object() {fr.Name, ts0, fyaw, fpitch, froll}) : ProgressBar1.Value += 1 : count += 1
         Next
         geotg_form.SortGridView.DataSource = dt
         ' Sorting on capture seconds is what puts DataGridView2 rows in time order.

@@ -79,6 +79,7 @@ Partial Class Form1
         Me.Label16 = New System.Windows.Forms.Label()
         Me.model_label = New System.Windows.Forms.Label()
         Me.ProgressBar1 = New System.Windows.Forms.ProgressBar()
+        Me.PictureBox3 = New System.Windows.Forms.PictureBox()
         Me.MaskAngle = New System.Windows.Forms.ComboBox()
         Me.Panel1.SuspendLayout()
         Me.Panel5.SuspendLayout()
@@ -919,6 +920,17 @@ Partial Class Form1
         Me.ProgressBar1.TabIndex = 118
         Me.ProgressBar1.Visible = False
         '
+        'PictureBox3
+        '
+        Me.PictureBox3.BackColor = System.Drawing.Color.Transparent
+        Me.PictureBox3.Image = My.Resources.Resources.prog
+        Me.PictureBox3.Location = New System.Drawing.Point(594, 240)
+        Me.PictureBox3.Name = "PictureBox3"
+        Me.PictureBox3.Size = New System.Drawing.Size(45, 45)
+        Me.PictureBox3.SizeMode = System.Windows.Forms.PictureBoxSizeMode.StretchImage
+        Me.PictureBox3.TabStop = False
+        Me.PictureBox3.Visible = False
+        '
         'MaskAngle
         '
         Me.MaskAngle.FormattingEnabled = True
@@ -947,6 +959,7 @@ Partial Class Form1
         Me.Controls.Add(Me.Label24)
         Me.Controls.Add(Me.status)
         Me.Controls.Add(Me.PictureBox1)
+        Me.Controls.Add(Me.PictureBox3)
         Me.Controls.Add(Me.Chart1)
         Me.Controls.Add(Me.total_events_lbl)
         Me.Controls.Add(Me.Panel5)

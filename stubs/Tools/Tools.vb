@@ -3,7 +3,7 @@
 ' (libimage-exiftool-perl), wget.exe (wget) and bin\crx2rnx.exe. The one exe is copied under each
 ' name; started as NAME.exe it runs /usr/bin/NAME with the same arguments, Windows paths turned into
 ' Unix ones (backslashes to '/', drive letter dropped), passing stdout/stderr through and returning
-' its exit code. crx2rnx, which no package provides, is done here: Compact RINEX 1.0 to RINEX 2.
+' its exit code; exiftool's text output gets the CRLF line ends that exiftool.exe prints on Windows. crx2rnx, which no package provides, is done here: Compact RINEX 1.0 to RINEX 2.
 Imports System.IO
 Imports System.Text
 Imports System.Text.RegularExpressions
@@ -14,8 +14,9 @@ Module Tools
         Dim args = Environment.GetCommandLineArgs().Skip(1).Select(Function(a) Regex.Replace(a.Replace("\", "/"), "^([^:/]*[=<>])?[A-Za-z]:/", "$1/")).ToArray()
         Try
             If name = "crx2rnx" Then Return Crx2Rnx(args)
-            Dim psi As New Diagnostics.ProcessStartInfo("/usr/bin/" & name, String.Join(" ", args.Select(Function(a) """" & a.Replace("""", "\""") & """"))) With {.UseShellExecute = False}
+            Dim psi As New Diagnostics.ProcessStartInfo("/usr/bin/" & name, String.Join(" ", args.Select(Function(a) """" & a.Replace("""", "\""") & """"))) With {.UseShellExecute = False, .RedirectStandardOutput = (name = "exiftool")}
             Using p = Diagnostics.Process.Start(psi)
+                If name = "exiftool" Then Console.Write(p.StandardOutput.ReadToEnd().Replace(vbLf, vbCrLf))
                 p.WaitForExit()
                 Return p.ExitCode
             End Using

@@ -50,6 +50,7 @@ Public Module App
         MyProject.Forms.datum_form = Nothing
         MyProject.Forms.Camera_form = Nothing
         MyProject.Forms.Form2 = Nothing
+        MyProject.Forms.geotg_form = Nothing
     End Sub
 
     ''' <summary>Shows Form1 so that Form1_Load runs, closing the dialogs it opens.</summary>
@@ -79,31 +80,37 @@ End Module
 
 ''' <summary>
 ''' Under dotnet test, Application.StartupPath is the test host's folder, not the program's; the
-''' files that ship beside PhotoPPK.exe are laid there for the tests and taken away after them.
+''' files that ship beside PhotoPPK.exe are laid there for the tests and taken away after them,
+''' and it is the working directory, as when the program is started from its folder.
 ''' </summary>
 Public Class ProgramFolder
     Implements IDisposable
 
     Private ReadOnly laid As New List(Of String)
+    Private ReadOnly workDir As String = Environment.CurrentDirectory
 
     Public Sub New()
         Dim source = AppDomain.CurrentDomain.BaseDirectory
-        For Each file In {"cnts.lst", "def.conf", "ag.conf", Path.Combine("Local_CS", "custom.xml")}
+        For Each file In {"cnts.lst", "def.conf", "ag.conf", Path.Combine("Local_CS", "custom.xml"), Path.Combine("bin", "exiftool.exe")}
             Dim target = Path.Combine(StartupDir, file)
             If IO.File.Exists(target) Then Continue For
             Directory.CreateDirectory(Path.GetDirectoryName(target))
             IO.File.Copy(Path.Combine(source, file), target)
             laid.Add(target)
         Next
+        Environment.CurrentDirectory = StartupDir
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
         For Each file In laid.Concat({Path.Combine(StartupDir, "tr.dat"), Path.Combine(StartupDir, "k.dat")})
             IO.File.Delete(file)
         Next
-        If Directory.Exists(Path.Combine(StartupDir, "Local_CS")) AndAlso Not Directory.EnumerateFileSystemEntries(Path.Combine(StartupDir, "Local_CS")).Any Then
-            Directory.Delete(Path.Combine(StartupDir, "Local_CS"))
-        End If
+        For Each folder In {"Local_CS", "bin"}
+            If Directory.Exists(Path.Combine(StartupDir, folder)) AndAlso Not Directory.EnumerateFileSystemEntries(Path.Combine(StartupDir, folder)).Any Then
+                Directory.Delete(Path.Combine(StartupDir, folder))
+            End If
+        Next
+        Environment.CurrentDirectory = workDir
     End Sub
 End Class
 
