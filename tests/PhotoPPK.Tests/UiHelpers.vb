@@ -50,6 +50,7 @@ Public Module App
         MyProject.Forms.datum_form = Nothing
         MyProject.Forms.Camera_form = Nothing
         MyProject.Forms.Form2 = Nothing
+        MyProject.Forms.geotg_form = Nothing
     End Sub
 
     ''' <summary>Shows Form1 so that Form1_Load runs, closing the dialogs it opens.</summary>
@@ -90,7 +91,7 @@ Public Class ProgramFolder
 
     Public Sub New()
         Dim source = AppDomain.CurrentDomain.BaseDirectory
-        For Each file In {"cnts.lst", "def.conf", "ag.conf", "antennas.csv", Path.Combine("Local_CS", "custom.xml"), Path.Combine("Geoids", "EGM96.zip"), Path.Combine("bin", "rnx2rtkp.exe"), Path.Combine("bin", "convbin.exe"), Path.Combine("bin", "crx2rnx.exe")}
+        For Each file In {"cnts.lst", "def.conf", "ag.conf", "antennas.csv", Path.Combine("Local_CS", "custom.xml"), Path.Combine("Geoids", "EGM96.zip"), Path.Combine("bin", "rnx2rtkp.exe"), Path.Combine("bin", "convbin.exe"), Path.Combine("bin", "crx2rnx.exe"), Path.Combine("bin", "exiftool.exe")}
             Dim target = Path.Combine(StartupDir, file)
             If IO.File.Exists(target) Then Continue For
             Directory.CreateDirectory(Path.GetDirectoryName(target))
