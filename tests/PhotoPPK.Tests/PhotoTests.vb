@@ -146,8 +146,8 @@ Public Class PhotoTests
             Assert.True(VerityCloud.geotagged)
             For k = 0 To 4
                 Dim gps = Exif(Path.Combine(flight, "DJI_000" & k + 1 & ".JPG"), "-GPS:GPSLatitudeRef", "-GPS:GPSLatitude", "-GPS:GPSLongitudeRef", "-GPS:GPSLongitude", "-GPS:GPSAltitudeRef", "-GPS:GPSAltitude")
-                Assert.Equal(CDbl(main.coords_geo(3 * k + 1)), If(gps(0) = "S", -1, 1) * Double.Parse(gps(1), IC), 7)
-                Assert.Equal(CDbl(main.coords_geo(3 * k)), If(gps(2) = "W", -1, 1) * Double.Parse(gps(3), IC), 7)
+                Assert.Equal(CDbl(main.coords_geo(3 * k + 1)), If(gps(0) = "S", -1, 1) * Double.Parse(gps(1), IC), 0.0000001)
+                Assert.Equal(CDbl(main.coords_geo(3 * k)), If(gps(2) = "W", -1, 1) * Double.Parse(gps(3), IC), 0.0000001)
                 Assert.Equal("0", gps(4))
                 Assert.Equal(CDbl(main.coords_geo(3 * k + 2)), Double.Parse(gps(5), IC), 3)
             Next
