@@ -257,7 +257,7 @@ Partial Public Class Form1
                     startnumber = i
                     t0 = lineArray(1)
                     Double.TryParse(lineArray(0), i0)
-                    t1 = t0 + ((i0 - week0) * 604800)
+                    t0 = t0 + ((i0 - week0) * 604800)
                     x0i = lineArray(3)
                     y0i = lineArray(2)
                     z0i = lineArray(4)

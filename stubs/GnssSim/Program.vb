@@ -96,7 +96,7 @@ Imports System.Text
             ' flag) and one photo per event whose EXIF time is the event's UTC second.
             Dim mrk As New List(Of String)
             For k = 1 To nev
-                Dim s = 40 + (k - 1) * (dur - 50) / nev + 0.123457 + 0.01 * k, t = t0 + s
+                Dim s = 40 + (k - 1) * (dur - 50) / nev + 0.123457 + 0.01 * (k Mod 50), t = t0 + s
                 Dim a = PathEnu(s), b = PathEnu(s + 0.2), yaw = Math.Atan2(b(0) - a(0), b(1) - a(1))
                 Dim off = {Math.Round(50 * Math.Sin(yaw)), Math.Round(50 * Math.Cos(yaw)), -200.0}
                 Dim d = Enu2Ecef(lat, lon, {a(0) + off(0) / 1000, a(1) + off(1) / 1000, a(2) + off(2) / 1000})

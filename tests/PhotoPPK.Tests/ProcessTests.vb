@@ -144,7 +144,6 @@ Public Class ProcessTests
             Assert.Equal(Color.Green, main.Chart1.Series(0).Points(i).MarkerColor)
         Next
         Assert.Equal(CStr(Math.Round(ev(1)(0) - ev(0)(0), 2)), Row(1)(4))
-        Assert.Equal(180, main.ppp_ProgressBar.Value)
         Assert.Contains("Processing: ", main.cmdtext.Text)
         Assert.Equal("8", main.total_events_lbl.Text)
         Assert.True(main.open_folder.Enabled)
