@@ -360,7 +360,6 @@ Partial Class Form1
         Me.cam_mod_btn.TabIndex = 155
         Me.cam_mod_btn.Text = "4. Select Camera Model"
         Me.cam_mod_btn.UseVisualStyleBackColor = False
-        Me.cam_mod_btn.Visible = False
         '
         'process
         '

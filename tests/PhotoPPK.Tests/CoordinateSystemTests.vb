@@ -134,7 +134,7 @@ Public Class CoordinateSystemTests
                    Geoid(cs, "Global Geoid Models", "EGM96")
                End Sub)
         Dim cam = MyProject.Forms.Camera_form
-        Run(cam, Sub() cam.ShowDialog(), Sub()
+        Run(cam, Sub() main.cam_mod_btn.PerformClick(), Sub()
                                                             cam.cameratype.SelectedItem = "Other camera"
                                                             cam.RoverHeight.Text = "0.25" : cam.groundheight.Text = "1.3"
                                                             cam.lever_x.Text = "0.01" : cam.lever_y.Text = "-0.02"
@@ -163,13 +163,12 @@ Public Class CoordinateSystemTests
         Assert.Equal(base, main.coords_to_wgs(502000.123, 6961000.456, 45.678))
     End Sub
 
-    ''' <summary>The camera dialog is opened itself: the first commit's designer hides "4. Select Camera Model".</summary>
     <Fact>
     Public Sub J12_camera_values_reach_processings_checks()
         Dim cam = MyProject.Forms.Camera_form
         main.process.Enabled = True
         For Each c In {({"0", "Please specify the antenna to camera"}), ({"25", "should be eneterd in meters and not mm"})}
-            Run(cam, Sub() cam.ShowDialog(), Sub()
+            Run(cam, Sub() main.cam_mod_btn.PerformClick(), Sub()
                                                                 cam.cameratype.SelectedItem = "Other camera"
                                                                 cam.RoverHeight.Text = c(0)
                                                                 cam.ok_btn.PerformClick()
