@@ -45,7 +45,7 @@ Partial Public Class Form1
     Friend WithEvents AircraftLog As System.Windows.Forms.TextBox
     Friend WithEvents status_lbl As System.Windows.Forms.Label
     Friend WithEvents time_label_gps As System.Windows.Forms.Label
-    Friend WithEvents WebBrowser1 As System.Windows.Forms.WebBrowser
+    Friend WithEvents WebBrowser1 As WebEngine.WebBrowser
 
     Public Function downloadEphemeris(yr As String, day As String, name As String) As Object
 
@@ -68,7 +68,7 @@ Partial Public Class Form1
             End While
 
             Dim ss = WebBrowser1.Document
-            For Each link As HtmlElement In WebBrowser1.Document.Links
+            For Each link As WebEngine.HtmlElement In WebBrowser1.Document.Links
                 Linkslist.Add(link.GetAttribute("href"))
             Next
             Dim bestfilename As String = ""

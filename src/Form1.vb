@@ -517,8 +517,8 @@ Partial Public Class Form1
                     End If
                     If Not zip_extracted Then
                         GeoidDownloader.Download(geoid_url, geoid_dir)
-                        If GeoidDownloader.ShowDialog() = DialogResult.Cancel Or DialogResult = DialogResult.Abort Then
-                            ' Cancelling the download falls back to ellipsoidal heights.
+                        If GeoidDownloader.ShowDialog() = DialogResult.Cancel Or GeoidDownloader.DialogResult = DialogResult.Abort Then
+                            ' Cancelling the download, or its failing, falls back to ellipsoidal heights.
                             geoid_name = "Ellipsoid"
                             CS_form.datum_text.Text = "Ellipsoid"
                         End If

@@ -82,9 +82,23 @@ Public Class FTPClass
     End Sub
 End Class
 
-''' <summary>The day's broadcast ephemeris, fetched when the archive's listing names no file.</summary>
+''' <summary>
+''' The day's broadcast ephemeris, fetched when the archive's listing names no merged file: the
+''' archive's RINEX 2 file brdcDDD0.YYn.gz, by wget.exe into folder\name.nav.gz. True when it came.
+''' </summary>
 Public Class EphemerisData
     Public Shared Function Download(startupPath As String, folder As String, year As String, day As String, name As String) As Boolean
+        Dim target = folder & "\" & name & ".nav.gz"
+        Dim wget As New ProcessStartInfo(startupPath & "\wget.exe", """https://igs.bkg.bund.de/root_ftp/IGS/BRDC/" & year & "/" & day & "/brdc" & day & "0." & year.Substring(2) & "n.gz"" --output-document=""" & target & """")
+        wget.WorkingDirectory = startupPath
+        wget.UseShellExecute = False
+        wget.WindowStyle = ProcessWindowStyle.Hidden
+        Using p = Process.Start(wget)
+            p.WaitForExit()
+            If p.ExitCode = 0 Then Return True
+        End Using
+        ' wget leaves an empty file behind when the fetch fails.
+        If File.Exists(target) Then File.Delete(target)
         Return False
     End Function
 End Class

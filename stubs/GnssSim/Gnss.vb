@@ -116,6 +116,16 @@ Public Module Gnss
         Return eps
     End Function
 
+    ' The simulated sky: the ephemerides of the satellites over the 5° cell that holds lat/lon, for
+    ' the GPS hour that holds t (toe at its middle). Every receiver simulated in that cell and hour
+    ' (a drone, its base, a network's stations) sees the same satellites, as receivers near each
+    ' other do.
+    Public Function SkyEphs(lat As Double, lon As Double, t As Double) As List(Of Eph)
+        Dim clat = Floor(lat / 5) * 5 + 2.5, clon = Floor(lon / 5) * 5 + 2.5
+        Rnd = New Random(7)
+        Return MakeEphs(Ecef(clat, clon, 0), clat, clon, Floor(t / 3600) * 3600 + 1800, 10)
+    End Function
+
     Function Ang(x As Double, bits As Integer) As Double
         x = IEEERemainder(x, 2 * PI)
         Return Q(x / SC, 2 ^ -bits) * SC

@@ -52,7 +52,7 @@ Imports System.Text
             Dim rate = Double.Parse(g("rate", "5"), IC), antH = Double.Parse(g("anth", "1.5"), IC)
             Dim t0 = (st - New DateTime(1980, 1, 6)).TotalSeconds, dur = minutes * 60
             Dim marker = Ecef(lat, lon, hgt), arp = Ecef(lat, lon, hgt + antH)
-            Dim ephs = MakeEphs(arp, lat, lon, t0 + dur / 2, 10)
+            Dim ephs = SkyEphs(lat, lon, t0 + dur / 2)
 
             ' Base: 1 Hz from 2 minutes before to 2 minutes after the flight.
             Dim bamb As New Dictionary(Of Integer, Integer()), beps As New List(Of Epoch)
