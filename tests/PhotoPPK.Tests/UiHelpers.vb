@@ -88,7 +88,7 @@ Public Class ProgramFolder
 
     Public Sub New()
         Dim source = AppDomain.CurrentDomain.BaseDirectory
-        For Each file In {"cnts.lst", "def.conf", "ag.conf", Path.Combine("Local_CS", "custom.xml")}
+        For Each file In {"cnts.lst", "def.conf", "ag.conf", Path.Combine("Local_CS", "custom.xml"), "7z.exe", "wget.exe", Path.Combine("bin", "7z.exe"), Path.Combine("bin", "crx2rnx.exe"), Path.Combine("bin", "rnx2rtkp.exe")}
             Dim target = Path.Combine(StartupDir, file)
             If IO.File.Exists(target) Then Continue For
             Directory.CreateDirectory(Path.GetDirectoryName(target))
