@@ -7,7 +7,7 @@ Imports Newtonsoft.Json
 Partial Public Class Base_station_frm
     Inherits System.Windows.Forms.Form
     Dim anttype As String
-    Public Shared htp As String
+    Public Shared htp As String = "https"
 
     Private Function get_cors()
         CS_form.wgs84_radio.Checked = True
@@ -261,7 +261,7 @@ Partial Public Class Base_station_frm
                     readStream.Close()
                     response.Close()
                     Dim Jss As New System.Web.Script.Serialization.JavaScriptSerializer
-                    Dim dic As Object = Jss.Deserialize(Of Object)(myjson)("files")
+                    Dim dic As Object = Jss.Deserialize(Of Dictionary(Of String, Object()))(myjson)("files")
                     For i2 As Integer = 0 To dic.length - 1
                         Dim f_id As Object = dic(i2)("fileId")
                         results.Add(f_id)

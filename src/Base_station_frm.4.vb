@@ -209,6 +209,33 @@ Partial Public Class Base_station_frm
             Dim download_directory As String = Form1.cors_dir & "_CORS_US"
         End If
     End Sub
+    ''' <summary>
+    ''' Opening the NOAA CORS tab lists the ten stations of NOAA's station list nearest the flight
+    ''' (djI_lat/dji_long), nearest first, as getcors_btn_Click reads them: name, latitude,
+    ''' longitude and height.
+    ''' </summary>
+    Private Sub TabControl1_SelectedIndexChanged(sender As Object, e As EventArgs) Handles TabControl1.SelectedIndexChanged
+        If TabControl1.SelectedTab IsNot TabPage2 Then Exit Sub
+        CorsGridView.Rows.Clear()
+        Try
+            ServicePointManager.SecurityProtocol = SecurityProtocolType.Tls12
+            Dim lines As String()
+            Using client As New WebClient()
+                lines = client.DownloadString("https://geodesy.noaa.gov/corsdata/coord/cors_stations.csv").Split({vbCr, vbLf}, StringSplitOptions.RemoveEmptyEntries)
+            End Using
+            Dim rad = Math.PI / 180
+            Dim nearest = From line In lines.Skip(1) Let f = line.Split(",")
+                          Order By Math.Acos(Math.Min(1, Math.Sin(f(1) * rad) * Math.Sin(Form1.djI_lat * rad) + Math.Cos(f(1) * rad) * Math.Cos(Form1.djI_lat * rad) * Math.Cos((f(2) - Form1.dji_long) * rad)))
+                          Select f Take 10
+            For Each f In nearest
+                CorsGridView.Rows.Add(f(0).ToUpper, f(1), f(2), f(3))
+            Next
+            If CorsGridView.Rows.Count > 0 Then CorsGridView.Rows(0).Selected = True
+        Catch ex As Exception
+            MessageBox.Show("Unable to list the NOAA CORS stations, please try again later.", "Info")
+        End Try
+    End Sub
+
     Private Function get_nav_files(baseurl As String, nav As String, gnav As String)
         Dim nav_tries = 0
 CHECK_NAV_FILES:
@@ -219,11 +246,11 @@ CHECK_NAV_FILES:
             proc.FileName = Application.StartupPath & "\bin\7z.exe"
             proc.WindowStyle = ProcessWindowStyle.Hidden
             My.Computer.Network.DownloadFile(baseurl & nav, Form1.cors_dir & "_CORS_US\" & nav)
-            proc.Arguments = "e " & Chr(34) & Form1.cors_dir & "_CORS_US\" & nav & Chr(34) & " -o" & Chr(34) & Form1.cors_dir & "_CORS_US\" & Chr(34)
+            proc.Arguments = "e " & Chr(34) & Form1.cors_dir & "_CORS_US\" & nav & Chr(34) & " -o" & Chr(34) & Form1.cors_dir & "_CORS_US" & Chr(34)
             Dim x As Process = Process.Start(proc)
             x.WaitForExit()
             My.Computer.Network.DownloadFile(baseurl & gnav, Form1.cors_dir & "_CORS_US\" & gnav)
-            proc.Arguments = "e " & Chr(34) & Form1.cors_dir & "_CORS_US\" & gnav & Chr(34) & " -o" & Chr(34) & Form1.cors_dir & "_CORS_US\" & Chr(34)
+            proc.Arguments = "e " & Chr(34) & Form1.cors_dir & "_CORS_US\" & gnav & Chr(34) & " -o" & Chr(34) & Form1.cors_dir & "_CORS_US" & Chr(34)
             Dim x_g As Process = Process.Start(proc)
             x_g.WaitForExit()
             Return 0
@@ -256,7 +283,7 @@ DOWNLOAD_HTTPS:
                 Threading.Thread.Sleep(2000)
                 ' With 7-Zip's "e" command, files are extracted without their folder paths, and
                 ' the -o switch takes the target folder with no space after it.
-                proc.Arguments = "e " & Chr(34) & Form1.cors_dir & "_CORS_US\" & name0 & Chr(34) & " -o" & Chr(34) & Form1.cors_dir & "_CORS_US\" & Chr(34)
+                proc.Arguments = "e " & Chr(34) & Form1.cors_dir & "_CORS_US\" & name0 & Chr(34) & " -o" & Chr(34) & Form1.cors_dir & "_CORS_US" & Chr(34)
                 Dim x As Process = Process.Start(proc)
                 x.WaitForExit()
                 Return 0
@@ -264,7 +291,7 @@ DOWNLOAD_HTTPS:
                 Using client As New WebClient()
                     client.DownloadFile(baseurl & name, Form1.cors_dir & "_CORS_US\" & name)
                 End Using
-                proc.Arguments = "e " & Chr(34) & Form1.cors_dir & "_CORS_US\" & name & Chr(34) & " -o" & Chr(34) & Form1.cors_dir & "_CORS_US\" & Chr(34)
+                proc.Arguments = "e " & Chr(34) & Form1.cors_dir & "_CORS_US\" & name & Chr(34) & " -o" & Chr(34) & Form1.cors_dir & "_CORS_US" & Chr(34)
                 Dim x As Process = Process.Start(proc)
                 x.WaitForExit()
                 Return 1

@@ -96,7 +96,7 @@ Partial Public Class Base_station_frm
                 End If
                 ' 7z "e" extracts without folder paths, so every file lands directly in _AlldayRTK
                 ' where the wildcards below look for it.
-                startinfo.Arguments = "e " & Chr(34) & (Form1.cors_dir & "_AlldayRTK\cors.zip") & Chr(34) & " -o" & Chr(34) & (Form1.cors_dir & "_AlldayRTK\") & Chr(34)
+                startinfo.Arguments = "e " & Chr(34) & (Form1.cors_dir & "_AlldayRTK\cors.zip") & Chr(34) & " -o" & Chr(34) & (Form1.cors_dir & "_AlldayRTK") & Chr(34)
                 Process.Start(startinfo).WaitForExit()
                 Dim dirInfo As System.IO.DirectoryInfo
                 Dim fleInfo() As System.IO.FileInfo
@@ -229,7 +229,7 @@ Partial Public Class Base_station_frm
 
             If response.StatusCode = HttpStatusCode.OK Then
                 Dim json_serializer As JavaScriptSerializer = New JavaScriptSerializer()
-                Dim json_module1 = json_serializer.Deserialize(Of Object)(temp)
+                Dim json_module1 = json_serializer.Deserialize(Of Object())(temp)
 
                 For i = 0 To json_module1.length - 1
                     ' Every site object needs id, lat, lng and height. A missing key throws, and

@@ -192,7 +192,7 @@ Partial Public Class Form1
                     Psi.FileName = Application.StartupPath & "\bin\7z.exe"
                     Psi.WindowStyle = ProcessWindowStyle.Hidden
                     For Each filename In gz
-                        Psi.Arguments = "e """ & filename & """ -o""" & cors_dir + "_CORS_US\"""
+                        Psi.Arguments = "e """ & filename & """ -o""" & cors_dir + "_CORS_US"""
                         Diagnostics.Process.Start(Psi).WaitForExit()
                     Next
                 End If

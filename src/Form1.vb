@@ -74,7 +74,7 @@ Partial Public Class Form1
             info.FileName = Application.StartupPath + "\bin\7z.exe"
             info.WindowStyle = ProcessWindowStyle.Hidden
             For Each fi In fi_gz
-                info.Arguments = "e " + """" + fi + """ -o" + """" + cors_dir + "_CORS_US\""" + ""
+                info.Arguments = "e " + """" + fi + """ -o" + """" + cors_dir + "_CORS_US""" + ""
                 ' WaitForExit runs the extractions one at a time and finishes them before the
                 ' results are read.
                 System.Diagnostics.Process.Start(info).WaitForExit()

@@ -37,14 +37,10 @@ Public Class FTPClass
     End Sub
 
     Public Sub chdir(dir As String)
-        Dim previous = folder
+        ' The subfolder must be listed in the current folder: the server refuses to list an empty
+        ' folder, so listing the subfolder itself cannot tell.
+        If Not getFileList("*").Contains(dir) Then Throw New WebException("550 No such folder: " & dir)
         folder &= dir & "/"
-        Try
-            Send("", WebRequestMethods.Ftp.ListDirectory)
-        Catch
-            folder = previous
-            Throw
-        End Try
     End Sub
 
     Public Function getFileList(mask As String) As String()

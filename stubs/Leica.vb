@@ -1,6 +1,10 @@
-' Stand-in for the SmartNet sign-in library (Leica.Program), which signs in with the user's
-' SmartNet account and hands back the API user and token that the rinex requests send. The
-' sign-in service cannot be had here: this stand-in hands on the account it was given.
+' Stand-in for the SmartNet sign-in library (Leica.Program). Main signs in at the SmartNet host
+' (XposHostname) with the user's account (XposUsername, XposPassword) and keeps the API client and
+' token that the sign-in hands back (apit, stok), which the rinex requests send as X-SDC-Client and
+' X-SDC-Auth. A refused sign-in throws the WebException it got.
+Imports System.Net
+Imports System.Text.RegularExpressions
+
 Namespace Leica
     Public Class Program
         Public Shared XposHostname As String = ""
@@ -10,9 +14,15 @@ Namespace Leica
         Public Shared stok As String = ""
 
         Public Shared Sub Main(args As String())
-            If XposUsername = "" Then Throw New UnauthorizedAccessException("No SmartNet account was given.")
-            apit = XposUsername
-            stok = XposPassword
+            apit = ""
+            stok = ""
+            Using client As New WebClient()
+                client.Headers(HttpRequestHeader.Authorization) = "Basic " & Convert.ToBase64String(Text.Encoding.UTF8.GetBytes(XposUsername & ":" & XposPassword))
+                client.Headers(HttpRequestHeader.ContentType) = "application/json"
+                Dim answer = client.UploadString("https://" & XposHostname & "/xpos/api/signin", "{}")
+                apit = Regex.Match(answer, """client""\s*:\s*""([^""]*)""").Groups(1).Value
+                stok = Regex.Match(answer, """token""\s*:\s*""([^""]*)""").Groups(1).Value
+            End Using
         End Sub
     End Class
 End Namespace

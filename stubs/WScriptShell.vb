@@ -9,7 +9,9 @@ Public Class WScriptShell
         command = command.Trim
         Dim fileEnd = If(command.StartsWith(""""), command.IndexOf(""""c, 1), command.IndexOf(" "c))
         If fileEnd < 0 Then fileEnd = command.Length
-        Dim info As New ProcessStartInfo(command.Substring(0, fileEnd).Trim(""""c), command.Substring(Math.Min(fileEnd + 1, command.Length)))
+        ' A relative program path ("bin\tool.exe") is found from the working directory, as on Windows.
+        Dim program = command.Substring(0, fileEnd).Trim(""""c).Replace("\", "/")
+        Dim info As New ProcessStartInfo(If(program.Contains("/"), IO.Path.GetFullPath(program), program), command.Substring(Math.Min(fileEnd + 1, command.Length)))
         info.UseShellExecute = False
         Using p = Process.Start(info)
             If Not waitOnReturn Then Return 0

@@ -3,7 +3,7 @@
 ' - POST /List.Sites: the sites of ROOT/alldayrtk/sites.csv (id, latitude, longitude, ellipsoidal
 '   height of the marker, antenna height) as [{"id","lat","lng","height"}];
 ' - POST /Get.Files {"type": "Hourly" or "Daily", "start_time", "end_time" (UTC), "sites": [id]}: a
-'   zip of the site's Hatanaka-compressed RINEX 2.11 observations, one file for each GPS hour of the
+'   zip of the site's Hatanaka-compressed RINEX 2.11 observations, one file for each hour of the
 '   span that is over (SITEDDDh.YYD, 1 s apart) or for each day that is over (SITEDDD0.YYD, 30 s
 '   apart), with the span's GPS and GLONASS navigation files (brdcDDD0.YYn, brdcDDD0.YYg); 404 when
 '   nothing of the span is over yet.
@@ -24,8 +24,8 @@ Module AllDayRtk
             Dim site = sites.FirstOrDefault(Function(s) body("sites")(0).ToString() = s(0))
             If site Is Nothing Then Reply(ctx, 404, "{""message"":""no such site""}", "application/json") : Return
             Dim daily = body("type").ToString() = "Daily", stepS = If(daily, 86400, 3600)
-            Dim t1 = GpsSeconds(DateTime.Parse(body("start_time").ToString(), CultureInfo.InvariantCulture), True)
-            Dim t2 = GpsSeconds(DateTime.Parse(body("end_time").ToString(), CultureInfo.InvariantCulture), True)
+            Dim t1 = GpsSeconds(DateTime.Parse(body("start_time").ToString(), CultureInfo.InvariantCulture))
+            Dim t2 = GpsSeconds(DateTime.Parse(body("end_time").ToString(), CultureInfo.InvariantCulture))
             Dim files As New Dictionary(Of String, Object), now = GpsNow(), first = Double.NaN, last = 0.0
             For a = Math.Floor(t1 / stepS) * stepS To t2 - 1 Step stepS
                 If a + stepS > now Then Exit For

@@ -20,6 +20,7 @@ Public Class NetworkTests
         ClearLicenceFiles()
         ResetForms()
         Directory.Delete(work, True)
+        File.Delete(Path.Combine(StartupDir, "api.lst"))
     End Sub
 
     ''' <summary>Runs the GNSS simulator into dir and returns the flight's start (GPS time).</summary>
@@ -44,7 +45,7 @@ Public Class NetworkTests
             File.WriteAllText(versions, "WellarelPhoto(9.98).msi" & vbLf & "WellarelPhoto(9.99).msi" & vbLf)
             Using closer As New DialogCloser()
                 StartForm1(closer)
-                Assert.Empty(closer.Seen)
+                Assert.True(closer.Seen.Count = 0, String.Join(" / ", closer.Seen))
             End Using
         Finally
             File.WriteAllText(versions, kept)
@@ -123,5 +124,194 @@ Public Class NetworkTests
             If Directory.Exists(hidden) Then Directory.Move(hidden, served)
             RemoveGeoid("Geoid99")
         End Try
+    End Sub
+
+    ''' <summary>
+    ''' A flight simulated at lat/lon/h that began 5 minutes into the GPS hour three hours ago, and
+    ''' Form1 as importing its log and MRK leaves it: folder, times, position; corrections go to work\base_*.
+    ''' </summary>
+    Function PastFlight(lat As Double, lon As Double, h As Double) As Form1
+        Dim hour = Date.UtcNow.AddHours(-3)
+        Dim inv = Globalization.CultureInfo.InvariantCulture
+        Dim start = Simulate(work, "--start", New Date(hour.Year, hour.Month, hour.Day, hour.Hour, 5, 0).ToString("yyyy-MM-ddTHH:mm:ss", inv),
+                             "--lat", lat.ToString(inv), "--lon", lon.ToString(inv), "--h", h.ToString(inv), "--events", "3")
+        Dim main = MyProject.Forms.Form1
+        main.folder_path = Path.Combine(work, "flight")
+        main.cors_dir = Path.Combine(work, "base")
+        main.AircraftLog.Text = Directory.GetFiles(main.folder_path, "*PPKRAW.obs")(0)
+        main.t_start = start
+        main.t_end = start.AddMinutes(10)
+        Form1.djI_lat = lat
+        Form1.dji_long = lon
+        main.rover_cords = {lon, lat}
+        main.rover_ecef = {lat, lon, h + 100}
+        Return main
+    End Function
+
+    ''' <summary>The flight's rover log processed against the base files with rnx2rtkp: the share of fixed epochs.</summary>
+    Function FixedShare(main As Form1, base As String(), lat As String, lon As String, h As Double) As Double
+        Dim pos = Path.Combine(work, "out.pos")
+        Dim args = "-k """ & Path.Combine(StartupDir, "def.conf") & """ -o """ & pos & """ """ & main.AircraftLog.Text & """ " & String.Join(" ", base.Select(Function(b) """" & b & """")) &
+                   " -l " & lat & " " & lon & " " & h.ToString(Globalization.CultureInfo.InvariantCulture)
+        Using p = Diagnostics.Process.Start(New Diagnostics.ProcessStartInfo("rnx2rtkp", args) With {.UseShellExecute = False, .RedirectStandardError = True})
+            p.StandardError.ReadToEnd()
+            p.WaitForExit()
+        End Using
+        Dim q = File.ReadAllLines(pos).Where(Function(l) Not l.StartsWith("%")).Select(Function(l) l.Split({" "c}, StringSplitOptions.RemoveEmptyEntries)(5)).ToArray()
+        Return q.Count(Function(v) v = "1") / Math.Max(1, q.Length)
+    End Function
+
+    ''' <summary>Opens the base dialog on its network tabs, as the base button and the network radio do.</summary>
+    Function BaseDialog(tab As Integer) As Base_station_frm
+        Dim dialog = MyProject.Forms.Base_station_frm
+        dialog.Show()
+        dialog.network_radio.Checked = True
+        dialog.TabControl1.SelectedIndex = tab
+        Application.DoEvents()
+        Return dialog
+    End Function
+
+    <Fact>
+    Public Sub J16_NOAA_lists_the_nearest_stations_and_sets_the_chosen_ones_data_as_base()
+        Using closer As New DialogCloser()
+            StartForm1(closer)
+            Dim main = PastFlight(38.84, -104.81, 1850)
+            Dim dialog = BaseDialog(1)
+            Assert.Equal("COA1", dialog.CorsGridView.Item(0, 0).Value)
+            Assert.Equal(6, dialog.CorsGridView.Rows.Count)
+            dialog.getcors_btn.PerformClick()
+            Assert.True(closer.Saw("Successfully downloaded the correction data"), String.Join(" / ", closer.Seen))
+            Assert.Equal({"38.8339", "-104.8214", "1839.512", "0.1"}, {dialog.N_cs.Text, dialog.E_cs.Text, dialog.H_cs.Text, dialog.BaseHeight.Text})
+            Assert.Equal("""" & main.cors_dir & "_CORS_US\CORS\*""", main.base_rinex)
+            Dim got = Directory.GetFiles(main.cors_dir & "_CORS_US").Where(Function(f) Not f.EndsWith(".gz")).ToArray()
+            Assert.True(FixedShare(main, got, "38.8339", "-104.8214", 1839.612) > 0.9)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub CORS_data_are_not_asked_for_within_an_hour_of_the_flights_end()
+        Using closer As New DialogCloser()
+            Dim main = StartForm1(closer)
+            main.t_end = Date.Now.AddMinutes(-30)
+            Dim dialog = BaseDialog(1)
+            dialog.CorsGridView.Rows.Add("COA1", "38.8339", "-104.8214", "1839.512")
+            dialog.getcors_btn.Enabled = True
+            dialog.getcors_btn.PerformClick()
+            Assert.True(closer.Saw("available one hour after the end of flight"))
+            Assert.False(Directory.Exists(main.cors_dir & "_CORS_US"))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub J17_AllDayRTK_lists_sites_by_distance_and_sets_the_chosen_ones_data_as_base()
+        Using closer As New DialogCloser()
+            StartForm1(closer)
+            Dim main = PastFlight(-27.47, 153.03, 40)
+            Dim dialog = BaseDialog(2)
+            dialog.allday_api.Text = "3f9a1c27d84e6b05a2c7e91f4d68b3a0"
+            dialog.show_allday_lst.PerformClick()
+            Assert.True(closer.Seen.Count = 0, String.Join(" / ", closer.Seen))
+            Assert.Equal("QBN1", dialog.Allday_gridview.Item(0, 0).Value)
+            Assert.Equal(11, dialog.Allday_gridview.Rows.Count)
+            dialog.download_allday.PerformClick()
+            Assert.True(closer.Saw("Successfully downloaded the correction data"), String.Join(" / ", closer.Seen))
+            ' From the site's list entry, then from its RINEX header.
+            Assert.Equal({-27.465, 153.03, 45.217}, {CDbl(dialog.N_cs.Text), CDbl(dialog.E_cs.Text), CDbl(dialog.H_cs.Text)}.Select(Function(v) Math.Round(v, 6)))
+            Dim got = Directory.GetFiles(main.cors_dir & "_AlldayRTK")
+            Assert.Contains(got, Function(f) f.EndsWith("." & main.t_start.ToString("yy") & "O"))
+            Assert.True(FixedShare(main, got.Where(Function(f) Not f.EndsWith(".zip")).ToArray(), "-27.465", "153.03", 45.217) > 0.9)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub AllDayRTK_refuses_a_wrong_token()
+        Using closer As New DialogCloser()
+            StartForm1(closer)
+            PastFlight(-27.47, 153.03, 40)
+            Dim dialog = BaseDialog(2)
+            dialog.allday_api.Text = "not-a-token"
+            dialog.show_allday_lst.PerformClick()
+            Assert.True(closer.Saw("Invalid API token."))
+            Assert.Equal(0, dialog.Allday_gridview.Rows.Count)
+            Assert.False(File.Exists(Path.Combine(StartupDir, "api.lst")))
+        End Using
+    End Sub
+
+    ''' <summary>Asks SmartNet Australia for the flight's corrections with the given password.</summary>
+    Function SmartNet(closer As DialogCloser, password As String) As Base_station_frm
+        closer.Answers("Nearest base station is") = DialogResult.OK
+        Dim dialog = BaseDialog(0)
+        dialog.Country_lst.SelectedItem = dialog.Country_lst.Items.Cast(Of String).First(Function(c) c.Contains("Australia"))
+        dialog.net_usr.Text = "demo"
+        dialog.net_pass.Text = password
+        dialog.apc_text.Text = "0"
+        dialog.Get_cors_btn.PerformClick()
+        Return dialog
+    End Function
+
+    <Fact>
+    Public Sub J18_SmartNet_finds_the_nearest_station_and_sets_its_data_as_base()
+        Using closer As New DialogCloser()
+            StartForm1(closer)
+            Dim main = PastFlight(-27.47, 153.03, 40)
+            Dim dialog = SmartNet(closer, "smartnet-demo")
+            Assert.True(closer.Saw("Nearest base station is BRSB"))
+            Assert.True(closer.Saw("Successfully downloaded the correction data"), String.Join(" / ", closer.Seen))
+            ' The site's GDA94 coordinates, taken to GDA2020.
+            Assert.Equal(-27.478, CDbl(dialog.N_cs.Text), 4)
+            Assert.Equal(153.04, CDbl(dialog.E_cs.Text), 4)
+            Dim got = Directory.GetFiles(main.cors_dir & "_CORS").Where(Function(f) Not f.EndsWith(".zip")).ToArray()
+            Assert.Equal(3, got.Length)
+            Assert.True(FixedShare(main, got, "-27.478", "153.04", 38.612) > 0.9)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub SmartNet_reports_a_refused_sign_in_and_a_flight_with_no_station_in_range()
+        Using closer As New DialogCloser()
+            StartForm1(closer)
+            PastFlight(-27.47, 153.03, 40)
+            Dim dialog = SmartNet(closer, "wrong")
+            Assert.True(closer.Saw("an unexpected error occurred"))
+            Assert.True(dialog.Get_cors_btn.Enabled)
+            MyProject.Forms.Form1.rover_cords = {140.0, -20.0}
+            SmartNet(closer, "smartnet-demo")
+            Assert.True(closer.Saw("There is no base station data available for this site"))
+            Assert.False(closer.Saw("Successfully downloaded"))
+        End Using
+    End Sub
+
+    ''' <summary>Sends the flight's VRS request as the given user.</summary>
+    Function Vrs(user As String) As Base_station_frm
+        Dim dialog = BaseDialog(3)
+        dialog.juser_txt.Text = user
+        dialog.jpass_txt.Text = "<PASSWORD>"
+        dialog.get_vrs_btn.PerformClick()
+        Return dialog
+    End Function
+
+    <Fact>
+    Public Sub J19_VRS_uploads_the_request_and_sets_the_result_as_base()
+        Using closer As New DialogCloser()
+            StartForm1(closer)
+            Dim main = PastFlight(35.68, 139.76, 30)
+            Dim dialog = Vrs("demo")
+            Assert.Equal("""" & main.cors_dir & "_VRS\vrs.18o""", main.base_rinex)
+            Assert.Equal("0", dialog.BaseHeight.Text)
+            Dim got = Directory.GetFiles(main.cors_dir & "_VRS", "vrs.18?")
+            Assert.Equal(3, got.Length)
+            Assert.True(FixedShare(main, got, "35.68", "139.76", 130) > 0.9)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub VRS_refuses_an_unknown_user()
+        Using closer As New DialogCloser()
+            StartForm1(closer)
+            Dim main = PastFlight(35.68, 139.76, 30)
+            Vrs("nobody")
+            Assert.True(closer.Saw("ppk@support.example"))
+            Assert.Null(main.base_rinex)
+        End Using
     End Sub
 End Class

@@ -8,6 +8,8 @@ Public Class DialogCloser
     Implements IDisposable
 
     Public ReadOnly Seen As New List(Of String)
+    ''' <summary>Answers for the dialogs whose caption or message holds the key; the rest are closed.</summary>
+    Public ReadOnly Answers As New Dictionary(Of String, DialogResult)
     Private ReadOnly keep As New List(Of Form)
     Private WithEvents timer As New Timer With {.Interval = 50}
 
@@ -21,7 +23,8 @@ Public Class DialogCloser
             If keep.Contains(f) OrElse Not f.Visible OrElse Not f.Modal Then Continue For
             Dim message = f.GetType().GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance)?.GetValue(f)
             Seen.Add(f.GetType().Name & "|" & f.Text & "|" & message)
-            f.Close()
+            Dim answer = Answers.FirstOrDefault(Function(a) Seen.Last().Contains(a.Key))
+            If answer.Key Is Nothing Then f.Close() Else f.DialogResult = answer.Value
         Next
     End Sub
 
