@@ -15,7 +15,7 @@ Module Program
         Dim http As New HttpListener
         http.Prefixes.Add("http://127.0.0.1:8480/")
         http.Start()
-        Dim ftp As New VrsFtp(Path.Combine(Root, "ftp"), Path.Combine(Root, "vrs"))
+        Dim ftp As New VrsFtp(Path.Combine(Root, "ftp"))
         ftp.Start()
         Console.WriteLine("NetSim: http 127.0.0.1:8480, ftp 127.0.0.1:21, data " & Root)
         Do

@@ -15,7 +15,7 @@ Class VrsFtp
     ReadOnly listener As New TcpListener(IPAddress.Loopback, 21)
     Dim running As Boolean = True
 
-    Sub New(ftpRoot As String, vrsDir As String)
+    Sub New(ftpRoot As String)
         root = ftpRoot
         For Each u In DataLines("vrs", "users.txt")
             Directory.CreateDirectory(Path.Combine(root, "JENOBA", "USER_" & u))
