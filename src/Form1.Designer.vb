@@ -40,7 +40,13 @@ Partial Class Form1
         Me.FolderBrowserDialog1 = New System.Windows.Forms.FolderBrowserDialog()
         Me.OpenFileDialog2 = New System.Windows.Forms.OpenFileDialog()
         Me.OpenFileDialog1 = New System.Windows.Forms.OpenFileDialog()
+        Me.ID = New System.Windows.Forms.DataGridViewTextBoxColumn()
+        Me.Latitude = New System.Windows.Forms.DataGridViewTextBoxColumn()
+        Me.Longitude = New System.Windows.Forms.DataGridViewTextBoxColumn()
         Me.Z = New System.Windows.Forms.DataGridViewTextBoxColumn()
+        Me.Interval = New System.Windows.Forms.DataGridViewTextBoxColumn()
+        Me.Accuracy = New System.Windows.Forms.DataGridViewTextBoxColumn()
+        Me.LocalTime = New System.Windows.Forms.DataGridViewTextBoxColumn()
         Me.total_events_lbl = New System.Windows.Forms.Label()
         Me.status = New System.Windows.Forms.Label()
         Me.PictureBox1 = New System.Windows.Forms.PictureBox()
@@ -79,6 +85,7 @@ Partial Class Form1
         Me.Label16 = New System.Windows.Forms.Label()
         Me.model_label = New System.Windows.Forms.Label()
         Me.ProgressBar1 = New System.Windows.Forms.ProgressBar()
+        Me.PictureBox3 = New System.Windows.Forms.PictureBox()
         Me.MaskAngle = New System.Windows.Forms.ComboBox()
         Me.Panel1.SuspendLayout()
         Me.Panel5.SuspendLayout()
@@ -413,6 +420,30 @@ Partial Class Form1
         '
         Me.OpenFileDialog2.Multiselect = True
         '
+        'ID
+        '
+        Me.ID.HeaderText = "ID"
+        Me.ID.MinimumWidth = 6
+        Me.ID.Name = "ID"
+        Me.ID.ReadOnly = True
+        Me.ID.Width = 50
+        '
+        'Latitude
+        '
+        Me.Latitude.HeaderText = "Latitude"
+        Me.Latitude.MinimumWidth = 6
+        Me.Latitude.Name = "Latitude"
+        Me.Latitude.ReadOnly = True
+        Me.Latitude.Width = 125
+        '
+        'Longitude
+        '
+        Me.Longitude.HeaderText = "Longitude"
+        Me.Longitude.MinimumWidth = 6
+        Me.Longitude.Name = "Longitude"
+        Me.Longitude.ReadOnly = True
+        Me.Longitude.Width = 125
+        '
         'Z
         '
         Me.Z.HeaderText = "Height_Ellipsoid"
@@ -420,6 +451,30 @@ Partial Class Form1
         Me.Z.Name = "Z"
         Me.Z.ReadOnly = True
         Me.Z.Width = 125
+        '
+        'Interval
+        '
+        Me.Interval.HeaderText = "Trigger Interval"
+        Me.Interval.MinimumWidth = 6
+        Me.Interval.Name = "Interval"
+        Me.Interval.ReadOnly = True
+        Me.Interval.Width = 125
+        '
+        'Accuracy
+        '
+        Me.Accuracy.HeaderText = "Accuracy(m)"
+        Me.Accuracy.MinimumWidth = 6
+        Me.Accuracy.Name = "Accuracy"
+        Me.Accuracy.ReadOnly = True
+        Me.Accuracy.Width = 125
+        '
+        'LocalTime
+        '
+        Me.LocalTime.HeaderText = "Local Trigger Time"
+        Me.LocalTime.MinimumWidth = 6
+        Me.LocalTime.Name = "LocalTime"
+        Me.LocalTime.ReadOnly = True
+        Me.LocalTime.Width = 150
         '
         'total_events_lbl
         '
@@ -516,6 +571,7 @@ Partial Class Form1
         Me.DataGridView1.BackgroundColor = System.Drawing.Color.FromArgb(CType(CType(240, Byte), Integer), CType(CType(240, Byte), Integer), CType(CType(240, Byte), Integer))
         Me.DataGridView1.BorderStyle = System.Windows.Forms.BorderStyle.None
         Me.DataGridView1.ColumnHeadersHeightSizeMode = System.Windows.Forms.DataGridViewColumnHeadersHeightSizeMode.AutoSize
+        Me.DataGridView1.Columns.AddRange(New System.Windows.Forms.DataGridViewColumn() {Me.ID, Me.Latitude, Me.Longitude, Me.Z, Me.Interval, Me.Accuracy, Me.LocalTime})
         Me.DataGridView1.Location = New System.Drawing.Point(252, 510)
         Me.DataGridView1.Name = "DataGridView1"
         Me.DataGridView1.ReadOnly = True
@@ -919,6 +975,17 @@ Partial Class Form1
         Me.ProgressBar1.TabIndex = 118
         Me.ProgressBar1.Visible = False
         '
+        'PictureBox3
+        '
+        Me.PictureBox3.BackColor = System.Drawing.Color.Transparent
+        Me.PictureBox3.Image = My.Resources.Resources.prog
+        Me.PictureBox3.Location = New System.Drawing.Point(594, 240)
+        Me.PictureBox3.Name = "PictureBox3"
+        Me.PictureBox3.Size = New System.Drawing.Size(45, 45)
+        Me.PictureBox3.SizeMode = System.Windows.Forms.PictureBoxSizeMode.StretchImage
+        Me.PictureBox3.TabStop = False
+        Me.PictureBox3.Visible = False
+        '
         'MaskAngle
         '
         Me.MaskAngle.FormattingEnabled = True
@@ -947,6 +1014,7 @@ Partial Class Form1
         Me.Controls.Add(Me.Label24)
         Me.Controls.Add(Me.status)
         Me.Controls.Add(Me.PictureBox1)
+        Me.Controls.Add(Me.PictureBox3)
         Me.Controls.Add(Me.Chart1)
         Me.Controls.Add(Me.total_events_lbl)
         Me.Controls.Add(Me.Panel5)

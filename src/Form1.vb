@@ -34,7 +34,7 @@ Partial Public Class Form1
     Private marks_offset As New ArrayList
     Private max_images As Integer
     Public cversion As Double
-    Public Shared geoid_name As String
+    Public Shared geoid_name As String = "Ellipsoid"
     Public Shared leap_sec As Double
     Public Shared is_nav As Boolean
     Public Shared trial As Boolean
@@ -354,7 +354,7 @@ Partial Public Class Form1
                     Dim GPS0b As DateTime = New DateTime(1980, 1, 6, 0, 0, 0)
                     Dim now0b = DateTime.Now
                     TimeZone.CurrentTimeZone.GetUtcOffset(now0b)
-                    Dim date0b = GPS0b.AddSeconds(time - leap_sec)
+                    Dim date0b = GPS0b.AddDays(weeknumber * 7).AddSeconds(time - leap_sec)
 
                     Dim time_stampb = Format(date0b.ToLocalTime, "yyyy.MM.dd HH:mm:ss")
 
@@ -518,7 +518,7 @@ Partial Public Class Form1
                     If Not zip_extracted Then
                         GeoidDownloader.Download(geoid_url, geoid_dir)
                         If GeoidDownloader.ShowDialog() = DialogResult.Cancel Or GeoidDownloader.DialogResult = DialogResult.Abort Then
-                            ' Cancelling the download, or its failing, falls back to ellipsoidal heights.
+                            ' Cancelling or failing the download falls back to ellipsoidal heights.
                             geoid_name = "Ellipsoid"
                             CS_form.datum_text.Text = "Ellipsoid"
                         End If
