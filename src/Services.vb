@@ -13,7 +13,8 @@ End Class
 
 ''' <summary>
 ''' An FTP session with the VRS service, at the host, folder and credentials that download_jftp
-''' names. chdir moves into a subfolder and fails when it does not exist.
+''' names. chdir moves into a subfolder and fails when it does not exist; getFileList fails when no
+''' name matches its mask, as the server's NLST of a mask does.
 ''' </summary>
 Public Class FTPClass
     Private Const Root As String = "ftp://ftp.vrs-service.example/JENOBA/"
@@ -46,7 +47,9 @@ Public Class FTPClass
     Public Function getFileList(mask As String) As String()
         Using reader As New StreamReader(Request("", WebRequestMethods.Ftp.ListDirectory).GetResponse().GetResponseStream())
             Dim pattern = "^" & Regex.Escape(mask).Replace("\*", ".*").Replace("\?", ".") & "$"
-            Return reader.ReadToEnd().Split({vbCr, vbLf}, StringSplitOptions.RemoveEmptyEntries).Select(Function(n) Path.GetFileName(n)).Where(Function(n) Regex.IsMatch(n, pattern)).ToArray
+            Dim names = reader.ReadToEnd().Split({vbCr, vbLf}, StringSplitOptions.RemoveEmptyEntries).Select(Function(n) Path.GetFileName(n)).Where(Function(n) Regex.IsMatch(n, pattern)).ToArray
+            If names.Length = 0 Then Throw New WebException("550 No files found: " & mask)
+            Return names
         End Using
     End Function
 

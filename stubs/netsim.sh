@@ -21,6 +21,7 @@ stop
 [ "${1:-start}" = stop ] && exit 0
 
 mkdir -p "$root/tls"
+rm -rf "$root/ftp"    # the VRS service's requests of an earlier start
 cp -rn "$here/NetSim/data/." "$root/"
 for h in $hosts; do grep -q "^127\.0\.0\.1 $h\$" /etc/hosts || echo "127.0.0.1 $h" >> /etc/hosts; done
 if [ ! -f "$root/tls/site.crt" ]; then

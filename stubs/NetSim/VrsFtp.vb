@@ -2,10 +2,10 @@
 ' server (passive mode) over ROOT/ftp that takes the login it is given (the program's credentials
 ' are placeholders), with a folder JENOBA/USER_name for each name in ROOT/vrs/users.txt. It answers
 ' a request as the service does: when the request's T.state file comes in beside its folder T
-' (which holds data.zip with analyze.ini, and status.csv), it checks the request and puts qc.zip in
-' the folder, or Error.txt saying what is wrong; when the status.csv sent back says "rrun", it puts
-' result.zip there: vrs.obs, vrs.nav and vrs.glo simulated at the requested place for the requested
-' span (times in UTC).
+' (which holds data.zip with analyze.ini, and status.csv), it takes T.state away, checks the request
+' and puts qc.zip in the folder, or Error.txt saying what is wrong; when the status.csv sent back
+' says "rrun", it puts result.zip there: vrs.obs, vrs.nav and vrs.glo simulated at the requested
+' place for the requested span (times in UTC). One session's failure ends that session alone.
 Imports System.IO.Compression
 Imports System.Net.Sockets
 Imports System.Threading
@@ -28,7 +28,13 @@ Class VrsFtp
                                  Do While running
                                      Try
                                          Dim c = listener.AcceptTcpClient()
-                                         ThreadPool.QueueUserWorkItem(Sub() Session(c))
+                                         ThreadPool.QueueUserWorkItem(Sub()
+                                                                          Try
+                                                                              Session(c)
+                                                                          Catch ex As Exception
+                                                                              Console.WriteLine(ex.ToString())
+                                                                          End Try
+                                                                      End Sub)
                                      Catch ex As Exception When Not running
                                      End Try
                                  Loop
@@ -133,6 +139,7 @@ Class VrsFtp
         Dim dir = Path.GetDirectoryName(file)
         If file.EndsWith(".state") Then
             Check(Path.Combine(dir, Path.GetFileNameWithoutExtension(file)))
+            IO.File.Delete(file)
         ElseIf Path.GetFileName(file) = "status.csv" AndAlso IO.File.ReadAllText(file).Contains("rrun") AndAlso IO.File.Exists(Path.Combine(dir, "qc.zip")) Then
             Run(dir)
         End If

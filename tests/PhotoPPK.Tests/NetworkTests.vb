@@ -21,6 +21,7 @@ Public Class NetworkTests
         ResetForms()
         Directory.Delete(work, True)
         File.Delete(Path.Combine(StartupDir, "api.lst"))
+        File.Delete(Path.Combine(StartupDir, "status.csv"))
     End Sub
 
     ''' <summary>Runs the GNSS simulator into dir and returns the flight's start (GPS time).</summary>
@@ -295,6 +296,8 @@ Public Class NetworkTests
         Using closer As New DialogCloser()
             StartForm1(closer)
             Dim main = PastFlight(35.68, 139.76, 30)
+            ' An earlier request's folder on the server: the new one is made beside it.
+            Directory.CreateDirectory(Path.Combine(NetRoot, "ftp", "JENOBA", "USER_demo", "20000101000000"))
             Dim dialog = Vrs("demo")
             Assert.Equal("""" & main.cors_dir & "_VRS\vrs.18o""", main.base_rinex)
             Assert.Equal("0", dialog.BaseHeight.Text)
