@@ -84,8 +84,10 @@ Public Class NetworkTests
         main.define_geoid()
     End Sub
 
+    ''' <summary>Removes a fetched geoid, and the folder that Mono names "Geoids\name" literally and cannot delete.</summary>
     Sub RemoveGeoid(name As String)
         If Directory.Exists(Path.Combine("Geoids", name)) Then Directory.Delete(Path.Combine("Geoids", name), True)
+        Diagnostics.Process.Start("rm", "-rf ""Geoids\" & name & """").WaitForExit()
         File.Delete(Path.Combine("Geoids", name & ".zip"))
     End Sub
 
@@ -98,6 +100,7 @@ Public Class NetworkTests
         End If
         Try
             Using closer As New DialogCloser(MyProject.Forms.GeoidDownloader)
+                RemoveGeoid("EGM2008")
                 DefineGeoid("EGM2008", closer)
                 Assert.Equal("EGM2008", Form1.geoid_name)
             End Using
