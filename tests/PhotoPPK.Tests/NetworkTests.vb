@@ -152,10 +152,14 @@ Public Class NetworkTests
         Return main
     End Function
 
-    ''' <summary>The flight's rover log processed against the base files with rnx2rtkp: the share of fixed epochs.</summary>
+    ''' <summary>
+    ''' The flight's rover log processed against the base files with rnx2rtkp, given in name order as
+    ''' its expansion of the program's wildcard gives them (hourly files out of order come to nothing):
+    ''' the share of fixed epochs.
+    ''' </summary>
     Function FixedShare(main As Form1, base As String(), lat As String, lon As String, h As Double) As Double
         Dim pos = Path.Combine(work, "out.pos")
-        Dim args = "-k """ & Path.Combine(StartupDir, "def.conf") & """ -o """ & pos & """ """ & main.AircraftLog.Text & """ " & String.Join(" ", base.Select(Function(b) """" & b & """")) &
+        Dim args = "-k """ & Path.Combine(StartupDir, "def.conf") & """ -o """ & pos & """ """ & main.AircraftLog.Text & """ " & String.Join(" ", base.OrderBy(Function(b) b).Select(Function(b) """" & b & """")) &
                    " -l " & lat & " " & lon & " " & h.ToString(Globalization.CultureInfo.InvariantCulture)
         Using p = Diagnostics.Process.Start(New Diagnostics.ProcessStartInfo("rnx2rtkp", args) With {.UseShellExecute = False, .RedirectStandardError = True})
             p.StandardError.ReadToEnd()

@@ -178,8 +178,9 @@ Public Class ProcessTests
         main.Insert.PerformClick()
         Assert.Equal(9, grid.RowCount)
         Assert.Equal(Enumerable.Range(0, 9).Select(Function(i) CStr(i)), Enumerable.Range(0, 9).Select(Function(i) Row(i)(0)))
+        ' The height is rounded to the millimetre (a midpoint of ...5 goes up).
         For c = 1 To 3
-            Assert.Equal((Val(before(1)(c)) + Val(before(2)(c))) / 2, Val(Row(2)(c)), 3)
+            Assert.Equal((Val(before(1)(c)) + Val(before(2)(c))) / 2, Val(Row(2)(c)), 0.0006)
         Next
         Assert.Equal(before(2).Skip(1).Take(3), Row(3).Skip(1).Take(3))
         Assert.Equal(Color.Yellow, grid.Rows(2).DefaultCellStyle.BackColor)
