@@ -13,7 +13,8 @@ End Class
 
 ''' <summary>
 ''' An FTP session with the VRS service, at the host, folder and credentials that download_jftp
-''' names. chdir moves into a subfolder and fails when it does not exist.
+''' names. chdir moves into a subfolder and fails when it does not exist; getFileList fails when no
+''' name matches its mask, as the server's NLST of a mask does.
 ''' </summary>
 Public Class FTPClass
     Private Const Root As String = "ftp://ftp.vrs-service.example/JENOBA/"
@@ -37,20 +38,18 @@ Public Class FTPClass
     End Sub
 
     Public Sub chdir(dir As String)
-        Dim previous = folder
+        ' The subfolder must be listed in the current folder: the server refuses to list an empty
+        ' folder, so listing the subfolder itself cannot tell.
+        If Not getFileList("*").Contains(dir) Then Throw New WebException("550 No such folder: " & dir)
         folder &= dir & "/"
-        Try
-            Send("", WebRequestMethods.Ftp.ListDirectory)
-        Catch
-            folder = previous
-            Throw
-        End Try
     End Sub
 
     Public Function getFileList(mask As String) As String()
         Using reader As New StreamReader(Request("", WebRequestMethods.Ftp.ListDirectory).GetResponse().GetResponseStream())
             Dim pattern = "^" & Regex.Escape(mask).Replace("\*", ".*").Replace("\?", ".") & "$"
-            Return reader.ReadToEnd().Split({vbCr, vbLf}, StringSplitOptions.RemoveEmptyEntries).Select(Function(n) Path.GetFileName(n)).Where(Function(n) Regex.IsMatch(n, pattern)).ToArray
+            Dim names = reader.ReadToEnd().Split({vbCr, vbLf}, StringSplitOptions.RemoveEmptyEntries).Select(Function(n) Path.GetFileName(n)).Where(Function(n) Regex.IsMatch(n, pattern)).ToArray
+            If names.Length = 0 Then Throw New WebException("550 No files found: " & mask)
+            Return names
         End Using
     End Function
 
@@ -82,9 +81,23 @@ Public Class FTPClass
     End Sub
 End Class
 
-''' <summary>The day's broadcast ephemeris, fetched when the archive's listing names no file.</summary>
+''' <summary>
+''' The day's broadcast ephemeris, fetched when the archive's listing names no merged file: the
+''' archive's RINEX 2 file brdcDDD0.YYn.gz, by wget.exe into folder\name.nav.gz. True when it came.
+''' </summary>
 Public Class EphemerisData
     Public Shared Function Download(startupPath As String, folder As String, year As String, day As String, name As String) As Boolean
+        Dim target = folder & "\" & name & ".nav.gz"
+        Dim wget As New ProcessStartInfo(startupPath & "\wget.exe", """https://igs.bkg.bund.de/root_ftp/IGS/BRDC/" & year & "/" & day & "/brdc" & day & "0." & year.Substring(2) & "n.gz"" --output-document=""" & target & """")
+        wget.WorkingDirectory = startupPath
+        wget.UseShellExecute = False
+        wget.WindowStyle = ProcessWindowStyle.Hidden
+        Using p = Process.Start(wget)
+            p.WaitForExit()
+            If p.ExitCode = 0 Then Return True
+        End Using
+        ' wget leaves an empty file behind when the fetch fails.
+        If File.Exists(target) Then File.Delete(target)
         Return False
     End Function
 End Class
