@@ -38,12 +38,12 @@ Public Class NetworkTests
     Public Sub J21_the_update_page_offers_a_newer_version_and_nothing_when_current()
         Dim versions = Path.Combine(NetRoot, "dji", "versions.txt"), kept = File.ReadAllText(versions)
         Try
-            File.WriteAllText(versions, "WellarelPhoto(9.99).msi" & vbLf & "WellarelPhoto(10.1).msi" & vbLf)
+            File.WriteAllText(versions, "WellarelP_ppk(9.99).msi" & vbLf & "WellarelP_ppk(10.1).msi" & vbLf)
             Using closer As New DialogCloser()
                 StartForm1(closer)
                 Assert.True(closer.Saw("New Version is Available!"))
             End Using
-            File.WriteAllText(versions, "WellarelPhoto(9.98).msi" & vbLf & "WellarelPhoto(9.99).msi" & vbLf)
+            File.WriteAllText(versions, "WellarelP_ppk(9.98).msi" & vbLf & "WellarelP_ppk(9.99).msi" & vbLf)
             Using closer As New DialogCloser()
                 StartForm1(closer)
                 Assert.True(closer.Seen.Count = 0, String.Join(" / ", closer.Seen))
