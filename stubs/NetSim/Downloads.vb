@@ -2,8 +2,6 @@
 ' - /dji/ is the update page: one link per installer named in ROOT/dji/versions.txt, which
 '   check_update reads for a newer version than the running one ("Name(9.99).msi");
 ' - /update/NAME.zip is a geoid model: a zip of the grid files under ROOT/geoids/NAME/.
-Imports System.IO.Compression
-
 Module Downloads
     Sub Serve(ctx As HttpListenerContext)
         Dim p = Uri.UnescapeDataString(ctx.Request.Url.AbsolutePath)
@@ -18,13 +16,8 @@ Module Downloads
         ElseIf p.StartsWith("/update/") AndAlso p.EndsWith(".zip") Then
             Dim dir = Path.Combine(Root, "geoids", Path.GetFileNameWithoutExtension(p))
             If Not Directory.Exists(dir) OrElse Not Directory.EnumerateFiles(dir).Any() Then Reply(ctx, 404, "Not Found") : Return
-            Dim ms As New MemoryStream
-            Using z As New ZipArchive(ms, ZipArchiveMode.Create, True)
-                For Each fl In Directory.GetFiles(dir, "*", SearchOption.AllDirectories)
-                    z.CreateEntryFromFile(fl, fl.Substring(dir.Length + 1).Replace("\", "/"))
-                Next
-            End Using
-            Reply(ctx, 200, ms.ToArray(), "application/zip")
+            Dim files = Directory.GetFiles(dir, "*", SearchOption.AllDirectories).ToDictionary(Function(fl) fl.Substring(dir.Length + 1).Replace("\", "/"), Function(fl) CObj(File.ReadAllBytes(fl)))
+            Reply(ctx, 200, Zip(files), "application/zip")
         Else
             Reply(ctx, 404, "Not Found")
         End If
