@@ -24,16 +24,6 @@ Public Class NetworkTests
         File.Delete(Path.Combine(StartupDir, "status.csv"))
     End Sub
 
-    ''' <summary>Runs the GNSS simulator into dir and returns the flight's start (GPS time).</summary>
-    Shared Function Simulate(dir As String, ParamArray args As String()) As Date
-        Dim psi As New Diagnostics.ProcessStartInfo("mono", """" & Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "GnssSim.exe") & """ """ & dir & """ " & String.Join(" ", args)) With {.UseShellExecute = False, .RedirectStandardOutput = True}
-        Using p = Diagnostics.Process.Start(psi)
-            Dim output = p.StandardOutput.ReadToEnd()
-            p.WaitForExit()
-            Return Date.Parse(Text.RegularExpressions.Regex.Match(output, "start (\S+ \S+) GPST").Groups(1).Value, Globalization.CultureInfo.InvariantCulture)
-        End Using
-    End Function
-
     <Fact>
     Public Sub J21_the_update_page_offers_a_newer_version_and_nothing_when_current()
         Dim versions = Path.Combine(NetRoot, "dji", "versions.txt"), kept = File.ReadAllText(versions)

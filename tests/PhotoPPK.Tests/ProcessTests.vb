@@ -21,8 +21,7 @@ Public Class ProcessTests
 
     ''' <summary>Runs the simulator, starts the program and imports the drone log (step 1).</summary>
     Private Sub Flight(ParamArray args As String())
-        Dim sim = Process.Start(New ProcessStartInfo("mono", String.Join(" ", {Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "GnssSim.exe"), dir, "--minutes", "3", "--events", "8"}.Concat(args))) With {.UseShellExecute = False, .RedirectStandardOutput = True})
-        sim.WaitForExit()
+        Simulate(dir, {"--minutes", "3", "--events", "8"}.Concat(args).ToArray())
         obs = Directory.GetFiles(Path.Combine(dir, "flight"), "*_PPKRAW.obs")(0)
         mrk = Directory.GetFiles(Path.Combine(dir, "flight"), "*_Timestamp.MRK")(0)
         Using start As New DialogCloser()

@@ -79,6 +79,16 @@ Public Module App
             File.Delete(Path.Combine(StartupDir, name))
         Next
     End Sub
+
+    ''' <summary>Runs the GNSS simulator into dir and returns the flight's start (GPS time).</summary>
+    Public Function Simulate(dir As String, ParamArray args As String()) As Date
+        Dim psi As New Diagnostics.ProcessStartInfo("mono", """" & Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "GnssSim.exe") & """ """ & dir & """ " & String.Join(" ", args)) With {.UseShellExecute = False, .RedirectStandardOutput = True}
+        Using p = Diagnostics.Process.Start(psi)
+            Dim output = p.StandardOutput.ReadToEnd()
+            p.WaitForExit()
+            Return Date.Parse(Text.RegularExpressions.Regex.Match(output, "start (\S+ \S+) GPST").Groups(1).Value, Globalization.CultureInfo.InvariantCulture)
+        End Using
+    End Function
 End Module
 
 ''' <summary>
