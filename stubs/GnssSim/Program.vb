@@ -51,13 +51,13 @@ Imports System.Text
             Dim lat = Double.Parse(g("lat", "-27.4698"), IC), lon = Double.Parse(g("lon", "153.0251"), IC), hgt = Double.Parse(g("h", "40"), IC)
             Dim rate = Double.Parse(g("rate", "5"), IC), antH = Double.Parse(g("anth", "1.5"), IC)
             Dim t0 = (st - New DateTime(1980, 1, 6)).TotalSeconds, dur = minutes * 60
-            Dim marker = Ecef(lat, lon, hgt), arp = Ecef(lat, lon, hgt + antH)
+            Dim marker = Ecef(lat, lon, hgt), arp = Ecef(lat, lon, hgt + antH), apc = Ecef(lat, lon, hgt + antH + PhaseCentreL1)
             Dim ephs = SkyEphs(lat, lon, t0 + dur / 2)
 
             ' Base: 1 Hz from 2 minutes before to 2 minutes after the flight.
             Dim bamb As New Dictionary(Of Integer, Integer()), beps As New List(Of Epoch)
             For t = t0 - 120 To t0 + dur + 120
-                beps.Add(New Epoch With {.T = t, .Obs = Observe(ephs, arp, t, bamb, 0.2)})
+                beps.Add(New Epoch With {.T = t, .Obs = Observe(ephs, apc, t, bamb, 0.2)})
             Next
             ' Drone: antenna path at the chosen rate; truth.txt keeps the simulated positions.
             Dim ramb As New Dictionary(Of Integer, Integer()), reps As New List(Of Epoch), truth As New List(Of String)
@@ -78,7 +78,7 @@ Imports System.Text
             Save(Path.Combine(bdir, "SIMB" & doy & "0." & yy & "o"), r2)
             Save(Path.Combine(bdir, "SIMB" & doy & "0." & yy & "n"), NavFile(2, ephs))
             Save(Path.Combine(bdir, "SIMB" & doy & "0." & yy & "d"), Hatanaka(r2))
-            WriteRtcm(Path.Combine(bdir, "SIMB_DJI.DAT"), beps, ephs, arp, 0)
+            WriteRtcm(Path.Combine(bdir, "SIMB_DJI.DAT"), beps, ephs, apc, 0)
             WriteUbx(Path.Combine(bdir, "SIMB_UBX.UBX"), beps, ephs)
             WriteNovatel(Path.Combine(bdir, "SIMB_NOV.ppk"), beps, ephs)
 

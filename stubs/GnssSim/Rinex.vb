@@ -11,6 +11,9 @@ End Class
 
 Public Module Rinex
     ReadOnly IC As CultureInfo = CultureInfo.InvariantCulture
+    ' The L1 phase centre above the ARP of the antenna the headers name (TRM57971.00 NONE), as
+    ' src/antennas.csv gives it: base stations' observations are simulated there.
+    Public Const PhaseCentreL1 As Double = 0.0669
 
     Public Function GpsDate(t As Double) As DateTime
         Return New DateTime(1980, 1, 6).AddTicks(CLng(Math.Round(t * 10000000.0)))

@@ -31,14 +31,14 @@ Module Sky
     End Function
 
     ' A station's RINEX 2.11 observation file from t1 to t2 every dt seconds: the marker at
-    ' lat/lon/h, the antenna antH above it.
+    ' lat/lon/h, the antenna antH above it, its phase observed at the L1 phase centre.
     Function StationObs(marker As String, lat As Double, lon As Double, h As Double, antH As Double, t1 As Double, t2 As Double, dt As Double) As String
         Return RinexText(StationLines(marker, lat, lon, h, antH, t1, t2, dt))
     End Function
 
     Function StationLines(marker As String, lat As Double, lon As Double, h As Double, antH As Double, t1 As Double, t2 As Double, dt As Double) As List(Of String)
         Dim eps As New List(Of Epoch), amb As New Dictionary(Of Integer, Integer())
-        Dim arp = Ecef(lat, lon, h + antH), ephs As List(Of Eph) = Nothing, hour = -1.0
+        Dim apc = Ecef(lat, lon, h + antH + PhaseCentreL1), ephs As List(Of Eph) = Nothing, hour = -1.0
         SyncLock SimLock
             For t = Math.Ceiling(t1 / dt) * dt To t2 Step dt
                 If Math.Floor(t / 3600) <> hour Then
@@ -47,7 +47,7 @@ Module Sky
                     ephs = SkyEphs(lat, lon, t)
                     Gnss.Rnd = keep
                 End If
-                eps.Add(New Epoch With {.T = t, .Obs = Observe(ephs, arp, t, amb, 0.2)})
+                eps.Add(New Epoch With {.T = t, .Obs = Observe(ephs, apc, t, amb, 0.2)})
             Next
         End SyncLock
         Return ObsFile(2, marker, Ecef(lat, lon, h), antH, eps, dt)

@@ -144,19 +144,24 @@ Public Class NetworkTests
 
     ''' <summary>
     ''' The flight's rover log processed against the base files with rnx2rtkp, given in name order as
-    ''' its expansion of the program's wildcard gives them (hourly files out of order come to nothing):
-    ''' the share of fixed epochs.
+    ''' its expansion of the program's wildcard gives them (hourly files out of order come to nothing),
+    ''' from the base position the dialog leaves, its height raised by the antenna height and phase
+    ''' centre as processing does: the share of fixed epochs, and the largest height error of a fixed
+    ''' epoch against the simulated drone (truth.txt).
     ''' </summary>
-    Function FixedShare(main As Form1, base As String(), lat As String, lon As String, h As Double) As Double
-        Dim pos = Path.Combine(work, "out.pos")
+    Function Solve(main As Form1, base As String(), dialog As Base_station_frm) As Double()
+        Dim pos = Path.Combine(work, "out.pos"), inv = Globalization.CultureInfo.InvariantCulture
+        Dim h = CDbl(dialog.H_cs.Text) + CDbl(dialog.BaseHeight.Text) + CDbl(dialog.apc_text.Text)
         Dim args = "-k """ & Path.Combine(StartupDir, "def.conf") & """ -o """ & pos & """ """ & main.AircraftLog.Text & """ " & String.Join(" ", base.OrderBy(Function(b) b).Select(Function(b) """" & b & """")) &
-                   " -l " & lat & " " & lon & " " & h.ToString(Globalization.CultureInfo.InvariantCulture)
+                   " -l " & dialog.N_cs.Text & " " & dialog.E_cs.Text & " " & h.ToString(inv)
         Using p = Diagnostics.Process.Start(New Diagnostics.ProcessStartInfo("rnx2rtkp", args) With {.UseShellExecute = False, .RedirectStandardError = True})
             p.StandardError.ReadToEnd()
             p.WaitForExit()
         End Using
-        Dim q = File.ReadAllLines(pos).Where(Function(l) Not l.StartsWith("%")).Select(Function(l) l.Split({" "c}, StringSplitOptions.RemoveEmptyEntries)(5)).ToArray()
-        Return q.Count(Function(v) v = "1") / Math.Max(1, q.Length)
+        Dim truth = File.ReadLines(Path.Combine(work, "truth.txt")).Skip(1).Select(Function(l) l.Split(" "c)).ToDictionary(Function(f) f(0) & " " & f(1), Function(f) Val(f(4)))
+        Dim rows = File.ReadAllLines(pos).Where(Function(l) Not l.StartsWith("%")).Select(Function(l) l.Split({" "c}, StringSplitOptions.RemoveEmptyEntries)).ToArray()
+        Dim fixedRows = rows.Where(Function(f) f(5) = "1").ToArray()
+        Return {fixedRows.Length / Math.Max(1, rows.Length), fixedRows.Max(Function(f) Math.Abs(Val(f(4)) - truth(f(0) & " " & f(1))))}
     End Function
 
     ''' <summary>Opens the base dialog on its network tabs, as the base button and the network radio do.</summary>
@@ -182,7 +187,9 @@ Public Class NetworkTests
             Assert.Equal({"38.8339", "-104.8214", "1839.512", "0.1"}, {dialog.N_cs.Text, dialog.E_cs.Text, dialog.H_cs.Text, dialog.BaseHeight.Text})
             Assert.Equal("""" & main.cors_dir & "_CORS_US\CORS\*""", main.base_rinex)
             Dim got = Directory.GetFiles(main.cors_dir & "_CORS_US").Where(Function(f) Not f.EndsWith(".gz")).ToArray()
-            Assert.True(FixedShare(main, got, "38.8339", "-104.8214", 1839.612) > 0.9)
+            Dim solution = Solve(main, got, dialog)
+            Assert.True(solution(0) > 0.9)
+            Assert.InRange(solution(1), 0, 0.03)
         End Using
     End Sub
 
@@ -217,7 +224,9 @@ Public Class NetworkTests
             Assert.Equal({-27.465, 153.03, 45.217}, {CDbl(dialog.N_cs.Text), CDbl(dialog.E_cs.Text), CDbl(dialog.H_cs.Text)}.Select(Function(v) Math.Round(v, 6)))
             Dim got = Directory.GetFiles(main.cors_dir & "_AlldayRTK")
             Assert.Contains(got, Function(f) f.EndsWith("." & main.t_start.ToString("yy") & "O"))
-            Assert.True(FixedShare(main, got.Where(Function(f) Not f.EndsWith(".zip")).ToArray(), "-27.465", "153.03", 45.217) > 0.9)
+            Dim solution = Solve(main, got.Where(Function(f) Not f.EndsWith(".zip")).ToArray(), dialog)
+            Assert.True(solution(0) > 0.9)
+            Assert.InRange(solution(1), 0, 0.03)
         End Using
     End Sub
 
@@ -260,7 +269,7 @@ Public Class NetworkTests
             Assert.Equal(153.04, CDbl(dialog.E_cs.Text), 4)
             Dim got = Directory.GetFiles(main.cors_dir & "_CORS").Where(Function(f) Not f.EndsWith(".zip")).ToArray()
             Assert.Equal(3, got.Length)
-            Assert.True(FixedShare(main, got, "-27.478", "153.04", 38.612) > 0.9)
+            Assert.True(Solve(main, got, dialog)(0) > 0.9)
         End Using
     End Sub
 
@@ -300,7 +309,9 @@ Public Class NetworkTests
             Assert.Equal("0", dialog.BaseHeight.Text)
             Dim got = Directory.GetFiles(main.cors_dir & "_VRS", "vrs.18?")
             Assert.Equal(3, got.Length)
-            Assert.True(FixedShare(main, got, "35.68", "139.76", 130) > 0.9)
+            Dim solution = Solve(main, got, dialog)
+            Assert.True(solution(0) > 0.9)
+            Assert.InRange(solution(1), 0, 0.03)
         End Using
     End Sub
 

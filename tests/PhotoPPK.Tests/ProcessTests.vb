@@ -35,7 +35,10 @@ Public Class ProcessTests
         End Using
     End Sub
 
-    ''' <summary>Step 2 and the base values as the base dialog's OK leaves them for SIMB.obs.</summary>
+    ''' <summary>
+    ''' Step 2, SIMB.obs opened in the base dialog (base files, antenna height and phase centre from
+    ''' its header), and the marker's coordinates as the base dialog's OK leaves them.
+    ''' </summary>
     Private Sub MrkAndBase()
         Using ans As New FileAnswer(main.OpenFileDialog1, mrk)
             main.open_mrk.PerformClick()
@@ -44,14 +47,13 @@ Public Class ProcessTests
         Form1.Projection = "WGS"
         Form1.geoid_name = "Ellipsoid"
         Dim b = MyProject.Forms.Base_station_frm
-        main.base_rinex = """" & Path.Combine(dir, "base", "SIMB.obs") & """"
-        Form1.is_nav = True
-        b.rinex_radio.Checked = True
-        b.BaseLog.Text = main.base_rinex
+        Using ans As New FileAnswer(b.OpenFileDialog2, Path.Combine(dir, "base", "SIMB.obs")), open As New InDialog(b, Sub() b.OpenBase.PerformClick())
+            closer.Keep.AddRange({b, ans.Form})
+            main.base_btn.PerformClick()
+        End Using
         b.N_cs.Text = "-27.4698"
         b.E_cs.Text = "153.0251"
         b.H_cs.Text = "40"
-        b.BaseHeight.Text = "1.5"
         main.process.Enabled = True
     End Sub
 

@@ -10,17 +10,18 @@ Public Class DialogCloser
     Public ReadOnly Seen As New List(Of String)
     ''' <summary>Answers for the dialogs whose caption or message holds the key; the rest are closed.</summary>
     Public ReadOnly Answers As New Dictionary(Of String, DialogResult)
-    Private ReadOnly keep As New List(Of Form)
+    ''' <summary>The dialogs left open for the test's own steps.</summary>
+    Public ReadOnly Keep As New List(Of Form)
     Private WithEvents timer As New Timer With {.Interval = 50}
 
     Public Sub New(ParamArray keepOpen As Form())
-        keep.AddRange(keepOpen)
+        Keep.AddRange(keepOpen)
         timer.Start()
     End Sub
 
     Private Sub timer_Tick(sender As Object, e As EventArgs) Handles timer.Tick
         For Each f In Application.OpenForms.Cast(Of Form).ToList()
-            If keep.Contains(f) OrElse Not f.Visible OrElse Not f.Modal Then Continue For
+            If Keep.Contains(f) OrElse Not f.Visible OrElse Not f.Modal Then Continue For
             Dim message = f.GetType().GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance)?.GetValue(f)
             Seen.Add(f.GetType().Name & "|" & f.Text & "|" & message)
             Dim answer = Answers.FirstOrDefault(Function(a) Seen.Last().Contains(a.Key))
