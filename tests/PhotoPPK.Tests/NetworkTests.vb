@@ -83,11 +83,12 @@ Public Class NetworkTests
 
     <Fact>
     Public Sub J14_a_geoid_that_is_not_bundled_is_fetched_and_unpacked()
-        Dim served = Path.Combine(NetRoot, "geoids", "EGM2008"), made = Not Directory.Exists(served)
-        If made Then
-            Directory.CreateDirectory(served)
-            File.WriteAllText(Path.Combine(served, "EGM2008_0.dat"), "153.000,-27.000,40.123" & vbLf & "153.000,-27.250,40.098" & vbLf)
-        End If
+        Dim served = Path.Combine(NetRoot, "geoids", "EGM2008"), hidden = served & ".away", inv = Globalization.CultureInfo.InvariantCulture
+        If Directory.Exists(served) Then Directory.Move(served, hidden)
+        ' A quarter-degree grid around 153 E 27.5 S in the program's layout, 40 m + 0.1 m a column + 0.01 m a row.
+        Directory.CreateDirectory(served)
+        File.WriteAllLines(Path.Combine(served, "EGM2008_1.dat"), From c In Enumerable.Range(0, 5) From r In Enumerable.Range(0, 5)
+                                                                   Select String.Join(",", {152.5 + c / 4, -27 - r / 4, 40 + c / 10 + r / 100}.Select(Function(v) v.ToString(inv))))
         Try
             Using closer As New DialogCloser(MyProject.Forms.GeoidDownloader)
                 RemoveGeoid("EGM2008")
@@ -97,8 +98,20 @@ Public Class NetworkTests
             For Each grid In Directory.GetFiles(served)
                 Assert.Equal(File.ReadAllBytes(grid), File.ReadAllBytes(Path.Combine("Geoids", "EGM2008", Path.GetFileName(grid))))
             Next
+            ' The base dialog's check line turns a height on the grid's node at 153 E 27.5 S (40.22 m) into an ellipsoidal one.
+            Form1.Projection = "WGS"
+            Dim b = MyProject.Forms.Base_station_frm
+            Using closer As New DialogCloser(b), check As New InDialog(b, Sub()
+                                                                           b.E_cs.Text = "153" : b.N_cs.Text = "-27.5" : b.H_cs.Text = "10"
+                                                                           GetType(Control).GetMethod("OnClick", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(b.Label15, {EventArgs.Empty})
+                                                                       End Sub)
+                MyProject.Forms.Form1.base_btn.Enabled = True
+                MyProject.Forms.Form1.base_btn.PerformClick()
+            End Using
+            Assert.Equal("Long: 153   Lat: -27.5   H: 50.22 Ellipsoid", b.calculated_cs.Text)
         Finally
-            If made Then Directory.Delete(served, True)
+            Directory.Delete(served, True)
+            If Directory.Exists(hidden) Then Directory.Move(hidden, served)
             RemoveGeoid("EGM2008")
         End Try
     End Sub
