@@ -268,10 +268,10 @@ Partial Public Class Base_station_frm
                     Dim base_cs_wgs As ArrayList
                     base_cs_wgs = Form1.from_ecef(b_x, b_y, b_z)
                     base_cs_wgs(2) = Math.Round(base_cs_wgs(2), 3, MidpointRounding.AwayFromZero)
-                    ' Latitude and longitude are rounded before projection, so the projected
-                    ' result uses the rounded degrees.
-                    base_cs_wgs(0) = Math.Round(base_cs_wgs(0), dec_place, MidpointRounding.AwayFromZero)
-                    base_cs_wgs(1) = Math.Round(base_cs_wgs(1), dec_place, MidpointRounding.AwayFromZero)
+                    ' Latitude and longitude keep 8 decimals before projection; dec_place is for
+                    ' the values shown.
+                    base_cs_wgs(0) = Math.Round(base_cs_wgs(0), 8, MidpointRounding.AwayFromZero)
+                    base_cs_wgs(1) = Math.Round(base_cs_wgs(1), 8, MidpointRounding.AwayFromZero)
                     ptCoordinates(0) = base_cs_wgs(0)
                     ptCoordinates(1) = base_cs_wgs(1)
                     zcoord(0) = base_cs_wgs(2)
@@ -281,8 +281,8 @@ Partial Public Class Base_station_frm
                         End If
                     End If
 
-                    ' Only the plane coordinates are replaced; the height stays the ellipsoidal
-                    ' height from the header.
+                    ' For GDA2020 only the plane coordinates are replaced; the height stays the
+                    ' ellipsoidal height from the header.
                     If gda20 = True Then
 
                         Dim utm_z As String = Form1.get_utm_zone(ptCoordinates(1), ptCoordinates(0))
@@ -298,6 +298,11 @@ Partial Public Class Base_station_frm
                         CS_form.projected_radio.Checked = True
 
                         CS_form.selected_global_proiection.Text = (coords_label.Text)
+                    ElseIf Form1.Custom_CS = True Then
+                        ' Any other projected system: the program's own conversion from WGS84,
+                        ' the height too (geoid, feet), as coords_to_wgs takes it back.
+                        ptCoordinates = Form1.coords_to_projected(ptCoordinates(0), ptCoordinates(1), zcoord(0))
+                        zcoord(0) = ptCoordinates(2)
                     End If
 
                     If Form1.Projection = "WGS" Then
@@ -521,7 +526,7 @@ Partial Public Class Base_station_frm
     End Sub
 
 
-    Private Sub set_prjs_btn_Click(sender As Object, e As EventArgs) Handles set_prjs_btn.Click
+    Private Sub set_prjs_btn_Click(sender As Object, e As EventArgs) Handles set_prjs_btn.Click, base_station_cs_change_button.Click
         ' Set before the dialog opens so CS_form knows it is configuring the base station.
         Form1.base_cs = True
 

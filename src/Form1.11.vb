@@ -141,7 +141,10 @@ Partial Public Class Form1
     Public Sub load_settings()
         OpenFileDialog1.Filter = "Setting File|*.psf"
         OpenFileDialog1.Title = "Load Settings"
-        If OpenFileDialog1.ShowDialog() <> DialogResult.OK Then Exit Sub
+        Dim picked = OpenFileDialog1.ShowDialog()
+        ' The drone log and MRK steps share the dialog and set no title of their own.
+        OpenFileDialog1.Title = ""
+        If picked <> DialogResult.OK Then Exit Sub
         Dim num = Function(v As String) If(decimal_char <> ".", v.Replace(".", decimal_char), v)
         Try
             For Each line In File.ReadAllLines(OpenFileDialog1.FileName)

@@ -74,6 +74,9 @@ Public Class BaseStationTests
     Private Function OpenBase(ParamArray files As String()) As DialogCloser
         main.Chart2.Series(0).Points.Clear()
         main.Chart2.Series(1).Points.Clear()
+        ' The user opens the files' folder (Mono's dialog refuses a typed path while it shows a folder
+        ' that does not exist, as an earlier run's folder it remembers or a missing Desktop).
+        b.OpenFileDialog2.InitialDirectory = Path.GetDirectoryName(files(0))
         Using answer As New FileAnswer(b.OpenFileDialog2, files)
             Return InBaseDialog(Sub() b.OpenBase.PerformClick(), answer.Form)
         End Using
@@ -143,6 +146,30 @@ Public Class BaseStationTests
                      End Sub)
         InBaseDialog(Sub() b.load_st_box.Checked = True)
         Assert.False(b.enter_base_coords_chk.Checked Or b.rnx_hdr_projected.Checked)
+        ' The drone log and MRK steps share the settings' file dialog and set no title.
+        Assert.Equal("", main.OpenFileDialog1.Title)
+        ' A projected system chosen first ("Coordinate system...", or "Change..." while typing), then the
+        ' header: its XYZ (-5046983.4381 2568782.1519 -2924519.9531) as cs2cs (PROJ 9.1) projected it once,
+        ' EPSG:4978 to EPSG:7856 (MGA 56, answered GDA2020): 502479.8689 6961528.0930, to EPSG:32756 (UTM 56S,
+        ' answered GDA94): 502479.8689 6961528.0929.
+        Dim cs = MyProject.Forms.CS_form
+        For Each c In {New With {.button = b.set_prjs_btn, .name = "GDA2020 MGA Zone 56", .answer = prompt.yes_btn, .north = 6961528.093},
+                       New With {.button = b.base_station_cs_change_button, .name = "WGS1984UTMZone56S", .answer = prompt.no_btn, .north = 6961528.0929}}
+            Using choose As New InDialog(cs, Sub()
+                                                 cs.projected_radio.Checked = True
+                                                 cs.selected_global_proiection.Text = c.name
+                                                 cs.Button7.PerformClick()
+                                             End Sub), answer As New InDialog(prompt, Sub() c.answer.PerformClick())
+                InBaseDialog(Sub()
+                                 b.enter_base_coords_chk.Checked = True
+                                 c.button.PerformClick()
+                                 b.rnx_hdr_projected.Checked = True
+                             End Sub, cs, prompt)
+            End Using
+            Assert.Equal({c.name, "Northing", "40"}, {b.coords_label.Text, b.Label11.Text, b.H_cs.Text})
+            Assert.Equal(502479.8689, CDbl(b.E_cs.Text), 3)
+            Assert.Equal(c.north, CDbl(b.N_cs.Text), 3)
+        Next
     End Sub
 
     Private Shared Sub ClickOn(c As Control)
