@@ -74,9 +74,6 @@ Public Class BaseStationTests
     Private Function OpenBase(ParamArray files As String()) As DialogCloser
         main.Chart2.Series(0).Points.Clear()
         main.Chart2.Series(1).Points.Clear()
-        ' The user opens the files' folder (Mono's dialog refuses a typed path while it shows a folder
-        ' that does not exist, as an earlier run's folder it remembers or a missing Desktop).
-        b.OpenFileDialog2.InitialDirectory = Path.GetDirectoryName(files(0))
         Using answer As New FileAnswer(b.OpenFileDialog2, files)
             Return InBaseDialog(Sub() b.OpenBase.PerformClick(), answer.Form)
         End Using

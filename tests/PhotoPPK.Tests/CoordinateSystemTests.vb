@@ -60,10 +60,8 @@ Public Class CoordinateSystemTests
         Pick(MyProject.Forms.datum_form.geoid_list, MyProject.Forms.datum_form.ok_btn, cs.select_geoid_btn, group, name)
     End Sub
 
-    ''' <summary>Save Settings and Load Settings, the file named in their file dialog (opened in its
-    ''' folder: Mono's dialog refuses a typed path while it shows a folder that does not exist).</summary>
+    ''' <summary>Save Settings and Load Settings, the file named in their file dialog.</summary>
     Private Shared Sub Answer(dialog As FileDialog, file As String, button As Button)
-        dialog.InitialDirectory = Path.GetDirectoryName(file)
         Using ans As New FileAnswer(dialog, file), closer As New DialogCloser(ans.Form)
             button.PerformClick()
         End Using

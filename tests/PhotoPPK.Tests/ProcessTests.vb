@@ -27,8 +27,6 @@ Public Class ProcessTests
         Using start As New DialogCloser()
             main = StartForm1(start)
         End Using
-        ' The user opens the flight folder (Mono's dialog may start in a folder that does not exist).
-        main.OpenFileDialog1.InitialDirectory = Path.GetDirectoryName(obs)
         Using ans As New FileAnswer(main.OpenFileDialog1, obs)
             closer = New DialogCloser(ans.Form)
             main.OpenLog.PerformClick()

@@ -136,9 +136,10 @@ Public Class UiCollection
 End Class
 
 ''' <summary>
-''' Answers the next showing of a file dialog as a user does: types the file names into its name
-''' box (each quoted when there are several) and presses its Open button. Form is the dialog's
-''' window, for DialogCloser to leave open.
+''' Answers the next showing of a file dialog as a user does: opens the files' folder (Mono's dialog
+''' refuses a typed path while it shows a folder that does not exist, as an earlier run's folder it
+''' remembers), types the file names into its name box (each quoted when there are several) and
+''' presses its Open button. Form is the dialog's window, for DialogCloser to leave open.
 ''' </summary>
 Public Class FileAnswer
     Implements IDisposable
@@ -150,6 +151,7 @@ Public Class FileAnswer
 
     Public Sub New(dialog As FileDialog, ParamArray files As String())
         Me.dialog = dialog
+        dialog.InitialDirectory = Path.GetDirectoryName(files(0))
         Form = Field("form")
         names = If(files.Length = 1, files(0), String.Join(" ", files.Select(Function(f) """" & f & """")))
         timer.Start()
