@@ -83,7 +83,7 @@ Public Module App
 
     ''' <summary>Runs the GNSS simulator into dir and returns the flight's start (GPS time).</summary>
     Public Function Simulate(dir As String, ParamArray args As String()) As Date
-        Dim psi As New Diagnostics.ProcessStartInfo("mono", """" & Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "GnssSim.exe") & """ """ & dir & """ " & String.Join(" ", args)) With {.UseShellExecute = False, .RedirectStandardOutput = True}
+        Dim psi As New Diagnostics.ProcessStartInfo("mono", """" & Path.Combine(Path.GetDirectoryName(GetType(App).Assembly.Location), "GnssSim.exe") & """ """ & dir & """ " & String.Join(" ", args)) With {.UseShellExecute = False, .RedirectStandardOutput = True}
         Using p = Diagnostics.Process.Start(psi)
             Dim output = p.StandardOutput.ReadToEnd()
             p.WaitForExit()
@@ -104,7 +104,7 @@ Public Class ProgramFolder
     Private ReadOnly workDir As String = Environment.CurrentDirectory
 
     Public Sub New()
-        Dim source = AppDomain.CurrentDomain.BaseDirectory
+        Dim source = Path.GetDirectoryName(GetType(App).Assembly.Location)
         For Each file In {"cnts.lst", "def.conf", "ag.conf", "antennas.csv", Path.Combine("Local_CS", "custom.xml"), Path.Combine("Geoids", "EGM96.zip"), "7z.exe", "wget.exe", Path.Combine("bin", "7z.exe"), Path.Combine("bin", "rnx2rtkp.exe"), Path.Combine("bin", "convbin.exe"), Path.Combine("bin", "crx2rnx.exe"), Path.Combine("bin", "exiftool.exe")}
             Dim target = Path.Combine(StartupDir, file)
             If IO.File.Exists(target) Then Continue For
