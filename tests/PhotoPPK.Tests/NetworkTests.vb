@@ -159,10 +159,10 @@ Public Class NetworkTests
     ''' The flight's rover log processed against the base files with rnx2rtkp, given in name order as
     ''' its expansion of the program's wildcard gives them (hourly files out of order come to nothing),
     ''' from the base position the dialog leaves, its height raised by the antenna height and phase
-    ''' centre as processing does: the share of fixed epochs, and the largest height error of a fixed
-    ''' epoch against the simulated drone (truth.txt).
+    ''' centre as processing does: over nine tenths of the epochs fixed and, unless the base was moved
+    ''' to another datum, every fixed height within 3 cm of the simulated drone (truth.txt).
     ''' </summary>
-    Function Solve(main As Form1, base As String(), dialog As Base_station_frm) As Double()
+    Sub AssertSolved(main As Form1, base As String(), dialog As Base_station_frm, Optional heights As Boolean = True)
         Dim pos = Path.Combine(work, "out.pos"), inv = Globalization.CultureInfo.InvariantCulture
         Dim h = CDbl(dialog.H_cs.Text) + CDbl(dialog.BaseHeight.Text) + CDbl(dialog.apc_text.Text)
         Dim args = "-k """ & Path.Combine(StartupDir, "def.conf") & """ -o """ & pos & """ """ & main.AircraftLog.Text & """ " & String.Join(" ", base.OrderBy(Function(b) b).Select(Function(b) """" & b & """")) &
@@ -174,8 +174,9 @@ Public Class NetworkTests
         Dim truth = File.ReadLines(Path.Combine(work, "truth.txt")).Skip(1).Select(Function(l) l.Split(" "c)).ToDictionary(Function(f) f(0) & " " & f(1), Function(f) Val(f(4)))
         Dim rows = File.ReadAllLines(pos).Where(Function(l) Not l.StartsWith("%")).Select(Function(l) l.Split({" "c}, StringSplitOptions.RemoveEmptyEntries)).ToArray()
         Dim fixedRows = rows.Where(Function(f) f(5) = "1").ToArray()
-        Return {fixedRows.Length / Math.Max(1, rows.Length), fixedRows.Max(Function(f) Math.Abs(Val(f(4)) - truth(f(0) & " " & f(1))))}
-    End Function
+        Assert.True(fixedRows.Length / Math.Max(1, rows.Length) > 0.9)
+        If heights Then Assert.InRange(fixedRows.Max(Function(f) Math.Abs(Val(f(4)) - truth(f(0) & " " & f(1)))), 0, 0.03)
+    End Sub
 
     ''' <summary>Opens the base dialog on its network tabs, as the base button and the network radio do.</summary>
     Function BaseDialog(tab As Integer) As Base_station_frm
@@ -200,9 +201,7 @@ Public Class NetworkTests
             Assert.Equal({"38.8339", "-104.8214", "1839.512", "0.1"}, {dialog.N_cs.Text, dialog.E_cs.Text, dialog.H_cs.Text, dialog.BaseHeight.Text})
             Assert.Equal("""" & main.cors_dir & "_CORS_US\CORS\*""", main.base_rinex)
             Dim got = Directory.GetFiles(main.cors_dir & "_CORS_US").Where(Function(f) Not f.EndsWith(".gz")).ToArray()
-            Dim solution = Solve(main, got, dialog)
-            Assert.True(solution(0) > 0.9)
-            Assert.InRange(solution(1), 0, 0.03)
+            AssertSolved(main, got, dialog)
         End Using
     End Sub
 
@@ -237,9 +236,7 @@ Public Class NetworkTests
             Assert.Equal({-27.465, 153.03, 45.217}, {CDbl(dialog.N_cs.Text), CDbl(dialog.E_cs.Text), CDbl(dialog.H_cs.Text)}.Select(Function(v) Math.Round(v, 6)))
             Dim got = Directory.GetFiles(main.cors_dir & "_AlldayRTK")
             Assert.Contains(got, Function(f) f.EndsWith("." & main.t_start.ToString("yy") & "O"))
-            Dim solution = Solve(main, got.Where(Function(f) Not f.EndsWith(".zip")).ToArray(), dialog)
-            Assert.True(solution(0) > 0.9)
-            Assert.InRange(solution(1), 0, 0.03)
+            AssertSolved(main, got.Where(Function(f) Not f.EndsWith(".zip")).ToArray(), dialog)
         End Using
     End Sub
 
@@ -282,7 +279,7 @@ Public Class NetworkTests
             Assert.Equal(153.04, CDbl(dialog.E_cs.Text), 4)
             Dim got = Directory.GetFiles(main.cors_dir & "_CORS").Where(Function(f) Not f.EndsWith(".zip")).ToArray()
             Assert.Equal(3, got.Length)
-            Assert.True(Solve(main, got, dialog)(0) > 0.9)
+            AssertSolved(main, got, dialog, heights:=False)
         End Using
     End Sub
 
@@ -322,9 +319,7 @@ Public Class NetworkTests
             Assert.Equal("0", dialog.BaseHeight.Text)
             Dim got = Directory.GetFiles(main.cors_dir & "_VRS", "vrs.18?")
             Assert.Equal(3, got.Length)
-            Dim solution = Solve(main, got, dialog)
-            Assert.True(solution(0) > 0.9)
-            Assert.InRange(solution(1), 0, 0.03)
+            AssertSolved(main, got, dialog)
         End Using
     End Sub
 
