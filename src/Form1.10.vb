@@ -84,8 +84,8 @@ Partial Public Class Form1
 
             ' Truncating to as many decimals as g.Res has lets a point exactly two steps away pass
             ' the <= 2 * Res test.
-            Dim lng_delta As Decimal = Math.Truncate(Math.Abs(lng - Points(0)) * multiplier) / multiplier
-            Dim lat_delta As Decimal = Math.Truncate(Math.Abs(lat - Points(1)) * multiplier) / multiplier
+            Dim lng_delta As Decimal = Math.Truncate(Math.Abs(lng - Double.Parse(Points(0), Globalization.CultureInfo.InvariantCulture)) * multiplier) / multiplier
+            Dim lat_delta As Decimal = Math.Truncate(Math.Abs(lat - Double.Parse(Points(1), Globalization.CultureInfo.InvariantCulture)) * multiplier) / multiplier
             If Convert.ToDouble(lng_delta) <= g.Res * 2 AndAlso Convert.ToDouble(lat_delta) <= g.Res * 2 AndAlso Not IsUnknownValue(g, geoid_lines(partialIndex).Split(",")(2)) Then
                 partialLines.Add(geoid_lines(partialIndex))
             End If
@@ -105,7 +105,7 @@ Partial Public Class Form1
         If partialLines.Count < 3 Then
             Return IIf(g.NoDataValue IsNot Nothing, g.NoDataValue, -10000)
         End If
-        Dim minDist(3) As Integer
+        Dim minDist(3) As Double
         Dim minHts(3) As Decimal
         For fff = 0 To 2
             Dim it = ComputeMinDistance(partialLines, pt2)
@@ -120,12 +120,11 @@ Partial Public Class Form1
         Next
         ' Reaching this line means all three nearest points are 300 or more away, so no divisor is
         ' zero. Each pass removes the nearest point, so d0 <= d1 <= d2 and the weights d0/d1 and
-        ' d0/d2 fall between 0 and 1. minDist is Integer, so each weight is rounded: distances
-        ' 400, 500 and 1200 give weights 1, 1 (0.8 rounds up) and 0 (0.33 rounds down).
+        ' d0/d2 fall between 0 and 1: distances 400, 500 and 1200 give weights 1, 0.8 and 0.33.
         minDist(1) = 1 / (minDist(1) / minDist(0))
         minDist(2) = 1 / (minDist(2) / minDist(0))
         ' This is a distance-weighted mean with the nearest point weighted 1; heights 40.1, 40.3
-        ' and 40.9 with weights 1, 1 and 0 give 40.2.
+        ' and 40.9 with weights 1, 0.8 and 0.33 give about 40.3.
         Intervalue = (minHts(0) * 1 + minHts(1) * minDist(1) + minHts(2) * minDist(2)) / (1 + minDist(1) + minDist(2))
         geoidCount += 1
         geoid0 = Intervalue
@@ -147,7 +146,7 @@ Partial Public Class Form1
         For p = 0 To hts.Count - 1
             mm(0) = hts(p).split("d")(0)
             mm(1) = hts(p).split("d")(1) * 111196
-            If mm(0) > 180 Then mm(0) = 180 - mm(0)
+            If mm(0) > 180 Then mm(0) = mm(0) - 360
             mm(0) *= 111196
             Dim dist As Double = Dist_NoSquare(mm, mm1)
             If p = 0 Then dmin = Dist_NoSquare(mm, mm1)
@@ -167,7 +166,7 @@ Partial Public Class Form1
         If geoidInfo.NoDataValue Is Nothing Then Return False
 
         Dim res = 0.0
-        If Double.TryParse(value, res) Then
+        If Double.TryParse(value, Globalization.NumberStyles.Float, Globalization.CultureInfo.InvariantCulture, res) Then
             Return res = geoidInfo.NoDataValue
         Else
             Return False
@@ -190,9 +189,9 @@ Partial Public Class Form1
         ' Base.
         SaveFileDialog2.Filter = "Setting File|*.psf"
         SaveFileDialog2.Title = "Save Settings"
+        Dim filewriter As StreamWriter = Nothing
         Try
             If SaveFileDialog2.ShowDialog() = DialogResult.OK Then
-                Dim filewriter As StreamWriter
                 filewriter = My.Computer.FileSystem.OpenTextFileWriter(SaveFileDialog2.FileName, False)
                 If Projection = "WGS" Then proj = "WGSGG"
                 If Projection = "Global" Then proj = "Projected," & CS_form.selected_global_proiection.Text
@@ -244,7 +243,8 @@ Partial Public Class Form1
                 filewriter.Close()
             End If
         Catch ex As Exception
-
+            If filewriter IsNot Nothing Then filewriter.Close()
+            MessageBox.Show("The settings could not be saved: " & ex.Message, "Warning!")
         End Try
 
     End Sub
@@ -307,7 +307,7 @@ Partial Public Class Form1
         End If
 
         If rerun Then
-            Dim wr As New StreamWriter("geoids\i.dat", False, System.Text.Encoding.Default)
+            Dim wr As New StreamWriter(pt & "\i.dat", False, System.Text.Encoding.Default)
 
             ' Coordinates are written as degrees, two-digit minutes and seconds with four
             ' decimals; latitude 35.123456 becomes "350724.4416".
@@ -327,10 +327,10 @@ Partial Public Class Form1
             Dim strLngSec As String
 
             If dLngSec < 10 Then
-                strLngSec = Convert.ToString(dLngSec)
+                strLngSec = dLngSec.ToString("0.0000", Globalization.CultureInfo.InvariantCulture)
                 strLngSec = "0" + strLngSec
             Else
-                strLngSec = Convert.ToString(dLngSec)
+                strLngSec = dLngSec.ToString("0.0000", Globalization.CultureInfo.InvariantCulture)
             End If
 
             Dim s_dLng As String = Convert.ToString(Int(lg)) + lngMinString + strLngSec
@@ -352,10 +352,10 @@ Partial Public Class Form1
             dLatiSec = FormatNumber(dLatiSec, 4)
 
             If dLatiSec < 10 Then
-                latMinString = Convert.ToString(dLatiSec)
+                latMinString = dLatiSec.ToString("0.0000", Globalization.CultureInfo.InvariantCulture)
                 latMinString = "0" + latMinString
             Else
-                latMinString = Convert.ToString(dLatiSec)
+                latMinString = dLatiSec.ToString("0.0000", Globalization.CultureInfo.InvariantCulture)
             End If
 
             Dim s_Lati As String = Convert.ToString(Int(lt)) + lngMinString + latMinString

@@ -45,7 +45,7 @@ Partial Public Class Form1
     Private Sub TabPage1_Click(sender As Object, e As EventArgs)
     End Sub
     Private Sub save_config()
-        Dim conf As StreamWriter
+        Dim conf As StreamWriter = Nothing
         Dim proj_string = ""
 
         Try
@@ -64,7 +64,7 @@ Partial Public Class Form1
                 proj_string = "Local_CS," & local_projection
             Else
                 ' Any Projection value not listed above falls here. With no local item selected,
-                ' SelectedItem is Nothing and the exception ends the save.
+                ' SelectedItem is Nothing and the exception ends the save with a message.
                 proj_string = "Local," & CS_form.local_cslist.SelectedItem.ToString
             End If
             conf.WriteLine("Projection," + proj_string)
@@ -88,8 +88,9 @@ Partial Public Class Form1
             conf.WriteLine("Camera," + camera_type + "," + rover_height + "," + gh + "," + lx + "," + ly)
             conf.WriteLine("Base," + base_height + "," + Base_station_frm.apc_text.Text)
             conf.Close()
-        Catch
-
+        Catch ex As Exception
+            If conf IsNot Nothing Then conf.Close()
+            MessageBox.Show("The settings could not be saved: " & ex.Message, "Warning!")
         End Try
     End Sub
     Private Sub open_folder_Click(sender As Object, e As EventArgs) Handles open_folder.Click
@@ -418,7 +419,7 @@ Partial Public Class Form1
                 If projections.ToString.Contains("AGD_1984") = True Then
                     Dim cs2 = ProjectionInfo.FromProj4String("+proj=longlat +ellps=aust_SA +towgs84=-117.763,-51.51,139.061,0.292,0.443,0.277,-0.191 +no_defs")
                     ' Same AGD_1984 branch as in to_geographic, in the other direction. Any
-                    ' exception skips the copy below and returns an all-zero result.
+                    ' exception is passed on to the caller.
                     Reproject.ReprojectPoints(xy, z, wgs, cs2, 0, 1)
 
                 Else
@@ -437,6 +438,7 @@ Partial Public Class Form1
             result(2) = z(0)
             Return result
         Catch
+            Throw
         End Try
 
         Return result
@@ -485,11 +487,13 @@ Partial Public Class Form1
     Public Function to_TTI(proj_out As String, xy() As Double, z() As Double)
         Dim result(2) As Double
         Dim wgs = KnownCoordinateSystems.Geographic.World.WGS1984
+        ' The same NAD83 UTM zone 17N that TTI_to_geo sets, and the inverse of its transform.
+        projections = KnownCoordinateSystems.Projected.UtmNad1983.NAD1983UTMZone17N
         Reproject.ReprojectPoints(xy, z, wgs, projections, 0, 1)
         xy(0) = xy(0) / 0.3048
         xy(1) = xy(1) / 0.3048
-        Dim new_x = 1.00027266702264 * xy(0) + 0.00262430375023297 * xy(1) - 3064231.2555432227
-        Dim new_y = -0.00262430375023297 * xy(0) + 1.00027266702264 * xy(1) - 1187905.3510797059
+        Dim new_x = 1.0000510723398488 * xy(0) - 0.0004016393954195386 * xy(1) + 364452.55051723163
+        Dim new_y = 0.0004016393954195386 * xy(0) + 1.0000510723398488 * xy(1) - 11555868.163328083
 
         result(0) = new_x
         result(1) = new_y

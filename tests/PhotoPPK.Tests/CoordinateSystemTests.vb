@@ -61,11 +61,12 @@ Public Class CoordinateSystemTests
     End Sub
 
     ''' <summary>Save Settings and Load Settings, the file named in their file dialog.</summary>
-    Private Shared Sub Answer(dialog As FileDialog, file As String, button As Button)
+    Private Shared Function Answer(dialog As FileDialog, file As String, button As Button) As DialogCloser
         Using ans As New FileAnswer(dialog, file), closer As New DialogCloser(ans.Form)
             button.PerformClick()
+            Return closer
         End Using
-    End Sub
+    End Function
 
     ''' <summary>WGS84 to the chosen system and back through the program's conversions, within a millimetre.</summary>
     Private Function RoundTrip(lon As Double, lat As Double, h As Double) As Double()
@@ -114,6 +115,12 @@ Public Class CoordinateSystemTests
         Dim feet = RoundTrip(-91.85, 45.2, 250.0)
         Assert.Equal(250.0 / 0.3048, feet(2), 3)
 
+        ' A named grid from a settings file: WGS84 to the TTI grid is the inverse of its conversion back.
+        MyProject.Forms.CS_form.local_cslist.Items.Add("TTI Grid")
+        Choose(Sub(cs) cs.local_cslist.SelectedItem = "TTI Grid")
+        Assert.Equal("TTI", Form1.Projection)
+        RoundTrip(-81.9, 31.8, 20.0)
+
         ' EGM96 heights at the NGA test points (the program takes up to three nearest grid nodes).
         Choose(Sub(cs)
                    cs.wgs84_radio.Checked = True
@@ -159,6 +166,14 @@ Public Class CoordinateSystemTests
                      {Form1.Projection, Form1.UTM_zone.ToString, Form1.geoid_name, b.coords_label.Text, main.model_label.Text, cam.RoverHeight.Text, cam.groundheight.Text, cam.lever_x.Text, cam.lever_y.Text})
         Assert.Equal({"502000.123", "6961000.456", "45.678", "1.5", "0.1"}, {b.E_cs.Text, b.N_cs.Text, b.H_cs.Text, b.BaseHeight.Text, b.apc_text.Text})
         Assert.Equal(base, main.coords_to_wgs(502000.123, 6961000.456, 45.678))
+
+        ' A save that fails (the local system chosen before is no longer selected) says so.
+        Choose(Sub(cs) cs.local_cslist.SelectedItem = "AGD84/AMG Zone56 Higgins")
+        Choose(Sub(cs)
+                   cs.local_cslist.SelectedIndex = -1
+                   cs.selected_global_proiection.Text = ""
+               End Sub)
+        Assert.True(Answer(main.SaveFileDialog2, Path.Combine(StartupDir, "failed.psf"), main.Button4).Saw("could not be saved"))
     End Sub
 
     <Fact>
@@ -252,6 +267,14 @@ Public Class CoordinateSystemTests
         Assert.Equal(100 - 41.001, height(153.0, -27.5), 3)
         Assert.Equal(100 - 52.65, height(179.99, -16.5), 2)
         Assert.Equal(100 - 52.65, height(-179.99, -16.5), 2)
+        ' Under a comma-decimal culture the grid's dot-decimal text reads the same.
+        Dim culture = Threading.Thread.CurrentThread.CurrentCulture
+        Threading.Thread.CurrentThread.CurrentCulture = New CultureInfo("de-DE") : main.decimal_char = ","
+        Try
+            Assert.Equal(100 - 41.001, height(153.0, -27.5), 3)
+        Finally
+            Threading.Thread.CurrentThread.CurrentCulture = culture : main.decimal_char = "."
+        End Try
         ' Exactly on the equator or the prime meridian no undulation is taken.
         Assert.Equal(100.0, height(0, 51.5))
         ' Off the grid the no-data value passes through as the height, also in feet.
