@@ -208,7 +208,7 @@ Partial Public Class Form1
 
             If Projection = "BW66s" Then
                 'utm zones
-                res = "+proj=utm +zone=" + UTM_zone.ToString + " +south + ellps = aust_SA + towgs84 = -122.14,-62.098,133.948,0.48055,0.452782,-0.10243,2.180868 +units= m + no_defs"
+                res = "+proj=utm +zone=" + UTM_zone.ToString + " +south +ellps=aust_SA +towgs84=-122.14,-62.098,133.948,0.48055,0.452782,-0.10243,2.180868 +units=m +no_defs"
 
                 Out = to_geographic(res, xy, z)
 
@@ -244,7 +244,7 @@ Partial Public Class Form1
             If Projection = "Higgins" Then
 
                 'utm zones
-                res = "+proj=utm +zone=" + UTM_zone.ToString + " +south + ellps=aust_SA +towgs84=-116,-50.47,141.69,0.23,0.39,0.344,0.0983 +units=m +no_defs"
+                res = "+proj=utm +zone=" + UTM_zone.ToString + " +south +ellps=aust_SA +towgs84=-116,-50.47,141.69,0.23,0.39,0.344,0.0983 +units=m +no_defs"
 
                 Out = to_geographic(res, xy, z)
 
@@ -307,6 +307,16 @@ Partial Public Class Form1
         Dim is_nodata As Boolean = False
         ' Grid setup and the GDA2020 block run before the Try, so exceptions there reach the
         ' caller instead of returning -1.
+        ' BL72 sets the shared projections object itself, so it runs also when none was set before.
+        If Projection = "BL72" Then
+            projections = ProjectionInfo.FromProj4String("+proj=lcc +lat_1=49.83333333333334 +lat_2=51.16666666666666 +lat_0=90 +lon_0=4.356939722222222 +x_0=150000.01256 +y_0=5400088.4378 +ellps=intl +towgs84=-106.869,52.2978,-103.724,0.3366,-0.457,1.8422,-1.2747 +units=m +no_defs")
+            Dim mim As String() = {"@Lb72"}
+            projections.GeographicInfo.Datum.DatumType = DatumType.GridShift
+            projections.GeographicInfo.Datum.NadGrids = mim
+            res = ""
+            Out = to_projected(res, xy, z)
+
+        End If
         If projections IsNot Nothing Then
             If projections.Name IsNot Nothing Then
 
@@ -334,16 +344,6 @@ Partial Public Class Form1
                     projections.GeographicInfo.Datum.NadGrids = mim
                 End If
 
-                ' This runs only when projections and its Name are both non-null.
-                If Projection = "BL72" Then
-                    projections = ProjectionInfo.FromProj4String("+proj=lcc +lat_1=49.83333333333334 +lat_2=51.16666666666666 +lat_0=90 +lon_0=4.356939722222222 +x_0=150000.01256 +y_0=5400088.4378 +ellps=intl +towgs84=-106.869,52.2978,-103.724,0.3366,-0.457,1.8422,-1.2747 +units=m +no_defs")
-                    Dim mim As String() = {"@Lb72"}
-                    projections.GeographicInfo.Datum.DatumType = DatumType.GridShift
-                    projections.GeographicInfo.Datum.NadGrids = mim
-                    res = ""
-                    Out = to_projected(res, xy, z)
-
-                End If
                 If projections.GeographicInfo.Name.Contains("OSGB_1936") Then
                     Dim mim As String() = {"@ENGLAND"}
                     If OSTN02 Then
@@ -451,7 +451,7 @@ Partial Public Class Form1
             If Projection = "Higgins" Then
 
                 'utm zones
-                res = "+proj=utm +zone=" + UTM_zone.ToString + " +south + ellps=aust_SA +towgs84=-116,-50.47,141.69,0.23,0.39,0.344,0.0983 +units=m +no_defs"
+                res = "+proj=utm +zone=" + UTM_zone.ToString + " +south +ellps=aust_SA +towgs84=-116,-50.47,141.69,0.23,0.39,0.344,0.0983 +units=m +no_defs"
 
                 Out = to_projected(res, xy, z)
             End If
@@ -579,7 +579,7 @@ Partial Public Class Form1
                 Dim namewithext As String = IO.Path.GetFileNameWithoutExtension(file)
                 Dim txt As String() = IO.File.ReadAllLines(file)
                 'TD1 fix, RTCV version 2 is TD1, convbin assumes it is TD2
-                For i As Integer = 0 To 50
+                For i As Integer = 0 To Math.Min(50, txt.Length - 1)
                     If txt(i).Contains("OBS TYPES") And txt(i).Contains("D1") Then
                         Dim t As Integer = txt(i).IndexOf("D1")
                         ' Remove(t, 3) drops "D1" plus the next character, and three characters go
@@ -635,10 +635,9 @@ Partial Public Class Form1
                         For Each fl As String In list
                             If fl.ToUpper().Contains("PPKRAW") Then
                                 datetext = fl
-                                ' SetCreationTimeUtc reads createDate as UTC, and SetLastWriteTime
-                                ' reads it as local time.
+                                ' Both stamps read createDate as UTC.
                                 IO.File.SetCreationTimeUtc(datetext, createDate)
-                                IO.File.SetLastWriteTime(datetext, createDate)
+                                IO.File.SetLastWriteTimeUtc(datetext, createDate)
 
                                 ' Only the first PPKRAW file gets the time stamps.
                                 Exit For
@@ -699,12 +698,13 @@ Partial Public Class Form1
                                 downloadEphemeris(t_start.Year, doe2, "nav1")
 
                             End If
-                            ' On a failed download the loop moves on to the next mark row, which
-                            ' stamps the file times again and retries.
+                            ' Only the first mark row is used: a failed download is not retried
+                            ' for the later rows.
                             If downloadEphemeris(createDate.Year.ToString, dayofyear, "nav") Then
                                 Return
                             End If
                         End If
+                        Return
                     End If
 
                 End If

@@ -211,6 +211,8 @@ Partial Public Class Form1
             ' spacing; e.g. 20 m spacing accepts 10 to 30 m.
             If Math.Abs(dis - img_d) < img_d * 0.5 Then loop_start = i : Exit For Else index = index + 1
         Next
+        ' No epoch pair fits the first photo spacing: nothing to match, ts stays as it is.
+        If loop_start = -1 Then Exit Sub
         Dim shifter As Integer = 0 : index = 0 : a = 0 : shift = 0
         ' Walks the photo gaps in order, searching up to six following epochs for each one. A
         ' match records the epoch pair. A longer track gap marks an extra epoch and shifts all
@@ -236,7 +238,8 @@ Partial Public Class Form1
         Try
             ExifToolIO.Initiailize()
         Catch ex As Exception
-            MessageBox.Show(ex.InnerException.ToString())
+            MessageBox.Show(ex.ToString)
+            Exit Sub
         End Try
         geotg_form.DataGridView2.Rows.Clear()
         xyz.Clear()
@@ -271,6 +274,7 @@ Partial Public Class Form1
         status_lbl.Text = "Sorting Photos and Applying IMU..."
         If orderedfiles.Count = 0 Then
             MessageBox.Show("No JPG photos found in : " + folder + "  please try again")
+            Exit Sub
         End If
         Dim epoch As New Date(1980, 1, 6, 0, 0, 0)
         Dim ts_list As New ArrayList
@@ -301,11 +305,12 @@ Partial Public Class Form1
             Dim fullpath As String = folder + "\" + fr.Name : ExifToolIO.Cmd("-T -ExifIFD:DateTimeOriginal", True) : Dim time As String = ExifToolIO.Execute(fullpath, 0)
             Dim ts As String : Dim a As String : Dim b As String
             ' Autel photos store attitude under Roll/Pitch/Yaw XMP tags, others under
-            ' Flight*Degree tags. This local ts hides the ts field inside the loop.
+            ' Flight*Degree tags. This local ts hides the ts field inside the loop. The values are
+            ' read with a dot as decimal separator; a missing tag gives 0.
             If make = "autel robotics" Then ts = "Roll" : a = "Pitch" : b = "Yaw" Else ts = "FlightRollDegree" : a = "FlightPitchDegree" : b = "FlightYawDegree"
-            ExifToolIO.Cmd("-s -s -s -xmp:" + ts, True) : Dim froll0 As String = ExifToolIO.Execute(fullpath, 0) : froll = froll0.Replace(vbCrLf, "")
-            ExifToolIO.Cmd("-s -s -s -xmp:" + a, True) : Dim fpitch0 As String = ExifToolIO.Execute(fullpath, 0) : fpitch = fpitch0.Replace(vbCrLf, "")
-            ExifToolIO.Cmd("-s -s -s -xmp:" + b, True) : Dim fyaw0 As String = ExifToolIO.Execute(fullpath, 0) : fyaw = fyaw0.Replace(vbCrLf, "")
+            ExifToolIO.Cmd("-s -s -s -xmp:" + ts, True) : Dim froll0 As String = ExifToolIO.Execute(fullpath, 0) : Double.TryParse(froll0.Replace(vbCrLf, ""), NumberStyles.Float, CultureInfo.InvariantCulture, froll)
+            ExifToolIO.Cmd("-s -s -s -xmp:" + a, True) : Dim fpitch0 As String = ExifToolIO.Execute(fullpath, 0) : Double.TryParse(fpitch0.Replace(vbCrLf, ""), NumberStyles.Float, CultureInfo.InvariantCulture, fpitch)
+            ExifToolIO.Cmd("-s -s -s -xmp:" + b, True) : Dim fyaw0 As String = ExifToolIO.Execute(fullpath, 0) : Double.TryParse(fyaw0.Replace(vbCrLf, ""), NumberStyles.Float, CultureInfo.InvariantCulture, fyaw)
             Dim ts0 As Double = (CDate(Format(DateTime.ParseExact(time.Replace(vbCrLf, ""), "yyyy:M:d HH:mm:ss", DateTimeFormatInfo.InvariantInfo), "yyyy.MM.dd HH:mm:ss")) - o_epoch).TotalSeconds : dt.Rows.Add(New Object() {fr.Name, ts0, fyaw, fpitch, froll}) : ProgressBar1.Value += 1 : count += 1
         Next
         geotg_form.SortGridView.DataSource = dt

@@ -114,6 +114,12 @@ Public Class CoordinateSystemTests
         Dim feet = RoundTrip(-91.85, 45.2, 250.0)
         Assert.Equal(250.0 / 0.3048, feet(2), 3)
 
+        ' Belgian Lambert 72 chosen while no system from the tree or a code has been set, as at start.
+        Form1.projections = Nothing
+        Choose(Sub(cs) cs.local_cslist.SelectedItem = "Belgian Lambert 72")
+        Assert.Equal("BL72", Form1.Projection)
+        Assert.InRange(RoundTrip(4.3517, 50.8467, 100.0)(0), 140000.0, 160000.0)
+
         ' EGM96 heights at the NGA test points (the program takes up to three nearest grid nodes).
         Choose(Sub(cs)
                    cs.wgs84_radio.Checked = True

@@ -47,7 +47,8 @@ Public Class NetworkTests
     Public Sub J15_processing_a_flight_without_PPKRAW_bin_fetches_its_days_navigation_file_as_nav_nav()
         Dim start = Simulate(work, "--events", "3")
         Dim flight = Path.Combine(work, "flight")
-        File.Delete(Directory.GetFiles(flight, "*PPKRAW.bin")(0))
+        Dim bin = Directory.GetFiles(flight, "*PPKRAW.bin")(0)
+        File.Move(bin, bin & ".kept")
         Using closer As New DialogCloser()
             Dim main = StartForm1(closer)
             main.folder_path = flight
@@ -60,6 +61,12 @@ Public Class NetworkTests
             main.process.Enabled = True
             main.process.PerformClick()
             Assert.True(closer.Saw("Please specify the antenna"))
+            ' The re-run for float results, with nav.nav there, stamps the drone's .bin with the first event's time.
+            File.Move(bin & ".kept", bin)
+            GetType(Form1).GetMethod("Process_Click_1", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(main, {Nothing, Nothing})
+            Dim first = File.ReadAllLines(Directory.GetFiles(flight, "*.MRK")(0))(0).Split(vbTab(0))
+            Dim stamp = New Date(1980, 1, 6).AddDays(7 * CInt(first(2).Trim("["c, "]"c))).AddSeconds(Double.Parse(first(1), Globalization.CultureInfo.InvariantCulture) - 30)
+            Assert.InRange((File.GetLastWriteTimeUtc(bin) - stamp).TotalSeconds, -0.01, 0.01)
         End Using
         ' The day's file holds the ephemerides the drone flew with.
         Dim flown = File.ReadAllLines(Directory.GetFiles(flight, "*PPKRAW.nav")(0))

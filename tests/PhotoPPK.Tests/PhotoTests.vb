@@ -71,6 +71,8 @@ Public Class PhotoTests
             Dim main = StartForm1(closer)
             Dim flight = Processed(main)
             Dim photos = Directory.GetFiles(flight, "*.JPG").OrderBy(Function(f) f).ToArray
+            ' The first photo has no roll tag: its roll is shown as 0.
+            Process.Start(New ProcessStartInfo("exiftool", "-q -overwrite_original -XMP:FlightRollDegree= """ & photos(0) & """") With {.UseShellExecute = False}).WaitForExit()
             ' Written in reverse order, so only the capture time can put them in order.
             For k = 0 To photos.Length - 1
                 File.SetLastWriteTime(photos(k), Date.Now.AddMinutes(-k))
@@ -85,7 +87,7 @@ Public Class PhotoTests
                 For k = 0 To photos.Length - 1
                     Dim att = Exif(photos(k), "-XMP:FlightYawDegree", "-XMP:FlightPitchDegree", "-XMP:FlightRollDegree")
                     For c = 0 To 2
-                        Assert.Equal(Double.Parse(att(c), IC), CDbl(grid(8 + c, k).Value), 6)
+                        Assert.Equal(If(att(c) = "-", 0, Double.Parse(att(c), IC)), CDbl(grid(8 + c, k).Value), 6)
                     Next
                     Assert.Equal(CDbl(main.coords_geo(3 * k + 2)), CDbl(grid(5, k).Value), 3)
                     Assert.Equal("0.03", grid(6, k).Value)
