@@ -121,6 +121,12 @@ Public Class CoordinateSystemTests
         Assert.Equal("TTI", Form1.Projection)
         RoundTrip(-81.9, 31.8, 20.0)
 
+        ' Belgian Lambert 72 chosen while no system from the tree or a code has been set, as at start.
+        Form1.projections = Nothing
+        Choose(Sub(cs) cs.local_cslist.SelectedItem = "Belgian Lambert 72")
+        Assert.Equal("BL72", Form1.Projection)
+        Assert.InRange(RoundTrip(4.3517, 50.8467, 100.0)(0), 140000.0, 160000.0)
+
         ' EGM96 heights at the NGA test points (the program takes up to three nearest grid nodes).
         Choose(Sub(cs)
                    cs.wgs84_radio.Checked = True
