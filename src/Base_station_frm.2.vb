@@ -114,6 +114,7 @@ Partial Public Class Base_station_frm
                         Exit While
                     End If
                 End While
+                b_reader.Close()
                 dd.Checked = True
                 Dim base_cs_wgs As ArrayList
 
@@ -262,6 +263,7 @@ Partial Public Class Base_station_frm
                             Exit While
                         End If
                     End While
+                    b_reader.Close()
                     dd.Checked = True
 
 
@@ -479,7 +481,7 @@ Partial Public Class Base_station_frm
     End Sub
 
     Private Sub Base_station_frm_Load(sender As Object, e As EventArgs) Handles MyBase.Load
-        If My.Computer.FileSystem.FileExists("api.lst") Then
+        If My.Computer.FileSystem.FileExists(Application.StartupPath + "\api.lst") Then
             ' Only the first line of api.lst is used.
             Dim strArrayApi As String() = IO.File.ReadAllLines(Application.StartupPath + "\api.lst")
             allday_api.Text = strArrayApi(0)

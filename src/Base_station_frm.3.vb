@@ -272,7 +272,7 @@ Partial Public Class Base_station_frm
         Catch ex As WebException
 
             Dim httpRes As HttpWebResponse = DirectCast(ex.Response, HttpWebResponse)
-            If httpRes.StatusCode = HttpStatusCode.Forbidden Then
+            If httpRes IsNot Nothing AndAlso httpRes.StatusCode = HttpStatusCode.Forbidden Then
                 Throw New WellarelException(httpRes.StatusDescription)
             Else
                 Throw ex
@@ -294,25 +294,27 @@ Partial Public Class Base_station_frm
         Try
             Dim length As Int64 = myHttpWebRequest.GetResponse().ContentLength
 
-            Dim WriteStream As New FileStream(saveas, FileMode.Create)
-            Do
-                ' Read data (up to 4k) from the stream
-                Dim bytes As Byte()
-                ReDim bytes(4095)
-                Dim nSize As Int32 = myHttpWebRequest.GetResponse().GetResponseStream().Read(bytes, 0, bytes.Length)
-                totalSize += nSize
+            Using response As WebResponse = myHttpWebRequest.GetResponse(), WriteStream As New FileStream(saveas, FileMode.Create)
+                Do
+                    ' Read data (up to 4k) from the stream
+                    Dim bytes As Byte()
+                    ReDim bytes(4095)
+                    Dim nSize As Int32 = myHttpWebRequest.GetResponse().GetResponseStream().Read(bytes, 0, bytes.Length)
+                    totalSize += nSize
 
-                If nSize = 0 Then
-                    Exit Do
-                End If
+                    If nSize = 0 Then
+                        Exit Do
+                    End If
 
-                WriteStream.Write(bytes, 0, nSize)
-            Loop
-            myHttpWebRequest.GetResponse().GetResponseStream().Close()
-            WriteStream.Close()
+                    WriteStream.Write(bytes, 0, nSize)
+                Loop
+                myHttpWebRequest.GetResponse().GetResponseStream().Close()
+                WriteStream.Close()
+            End Using
             ZipFile.ExtractToDirectory(saveas, Form1.cors_dir & "_CORS\")
         Catch ex As Exception
-
+            MessageBox.Show("Sorry, an error occurred when downloading the correction data. Please try again later.")
+            Throw
         End Try
         Return results
     End Function
@@ -322,7 +324,7 @@ Partial Public Class Base_station_frm
             MessageBox.Show("Please select your country.")
             Exit Sub
         End If
-        If apc_text.Text > 0.5 Then
+        If Not IsNumeric(apc_text.Text) OrElse apc_text.Text > 0.5 Then
             MessageBox.Show("Invalid phase center, the phase center must be entered in meters.")
             Exit Sub
         End If
@@ -336,7 +338,7 @@ Partial Public Class Base_station_frm
             If Not net_usr.Text = "" And Not net_pass.Text = "" Then
                 If remem_chk.Checked Then
                     Dim remem As StreamWriter = My.Computer.FileSystem.OpenTextFileWriter(Application.StartupPath & "\rem.lst", False)
-                    remem.Write(net_usr.Text & "," & net_pass.Text)
+                    remem.Write(net_usr.Text & "," & Convert.ToBase64String(System.Security.Cryptography.ProtectedData.Protect(System.Text.Encoding.UTF8.GetBytes(net_pass.Text), Nothing, System.Security.Cryptography.DataProtectionScope.CurrentUser)))
                     remem.Close()
                 Else
                     If My.Computer.FileSystem.FileExists(Application.StartupPath & "\rem.lst") Then

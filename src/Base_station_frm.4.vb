@@ -317,10 +317,10 @@ DOWNLOAD_HTTPS:
         Else
             If j_rembox.Checked Then
                 Dim sw As StreamWriter = My.Computer.FileSystem.OpenTextFileWriter(Application.StartupPath & "\rem.lst", False)
-                sw.Write(juser_txt.Text & "," & jpass_txt.Text)
+                sw.Write(juser_txt.Text & "," & Convert.ToBase64String(System.Security.Cryptography.ProtectedData.Protect(System.Text.Encoding.UTF8.GetBytes(jpass_txt.Text), Nothing, System.Security.Cryptography.DataProtectionScope.CurrentUser)))
                 sw.Close()
             Else
-                If My.Computer.FileSystem.FileExists("rem.lst") Then Kill("rem.lst")
+                If My.Computer.FileSystem.FileExists(Application.StartupPath & "\rem.lst") Then Kill(Application.StartupPath & "\rem.lst")
             End If
             Dim vrs_retr As Integer = getftp()
             ' Only a result of 0 from getftp counts as success. Any other value just re-enables

@@ -664,12 +664,13 @@ Partial Public Class Form1
                         CS_form.local_cslist.Items.Add(custom_xml(x12))
                     Next
                 End If
-                If My.Computer.FileSystem.FileExists("rem.lst") Then
+                If My.Computer.FileSystem.FileExists(Application.StartupPath & "\rem.lst") Then
                     Dim lines = System.IO.File.ReadAllLines(Application.StartupPath & "\rem.lst")
-                    ' Only the first line of rem.lst is used, as "user,password".
+                    ' Only the first line of rem.lst is used, as "user,password", the password
+                    ' protected for the current user and in Base64.
                     lines = lines(0).Split(",")
                     Base_station_frm.net_usr.Text = lines(0)
-                    Base_station_frm.net_pass.Text = lines(1)
+                    Base_station_frm.net_pass.Text = System.Text.Encoding.UTF8.GetString(System.Security.Cryptography.ProtectedData.Unprotect(Convert.FromBase64String(lines(1)), Nothing, System.Security.Cryptography.DataProtectionScope.CurrentUser))
                 End If
 
             Catch ex As Exception

@@ -292,9 +292,19 @@ Public Class BaseStationTests
             main.t_start = sim.Start.AddSeconds(181)
             Assert.True(OpenBase(sim.Base(name)).Saw("does not cover this mission's start/stop time"))
             Assert.False(main.graph_box.Visible)
+            Assert.True(b.Ok_btn.Enabled)
             main.t_start = sim.Start.AddSeconds(180)
             Assert.Empty(OpenBase(sim.Base(name)).Seen)
             Assert.True(main.graph_box.Visible)
+        Next
+        ' A log with no data in it converts to nothing: it is refused, and OK stays usable.
+        For Each name In {"SIMB_DJI.DAT", "SIMB_NOV.ppk", "SIMB_UBX.UBX"}
+            Dim empty = sim.Base(name, "empty")
+            File.WriteAllBytes(empty, {})
+            Assert.True(OpenBase(empty).Saw("Unable to convert this file"))
+            Assert.True(b.Ok_btn.Enabled)
+            Assert.Equal("", main.base_rinex)
+            Assert.False(main.process.Enabled)
         Next
     End Sub
 

@@ -271,6 +271,7 @@ Public Class NetworkTests
         Using closer As New DialogCloser()
             StartForm1(closer)
             Dim main = PastFlight(-27.47, 153.03, 40)
+            MyProject.Forms.Base_station_frm.remem_chk.Checked = True
             Dim dialog = SmartNet(closer, "smartnet-demo")
             Assert.True(closer.Saw("Nearest base station is BRSB"))
             Assert.True(closer.Saw("Successfully downloaded the correction data"), String.Join(" / ", closer.Seen))
@@ -280,7 +281,17 @@ Public Class NetworkTests
             Dim got = Directory.GetFiles(main.cors_dir & "_CORS").Where(Function(f) Not f.EndsWith(".zip")).ToArray()
             Assert.Equal(3, got.Length)
             AssertSolved(main, got, dialog, heights:=False)
+            AssertRemembered(closer, "demo", "smartnet-demo")
         End Using
+    End Sub
+
+    ''' <summary>The remembered sign-in (rem.lst) keeps the password out of plain sight and is read back at the next start.</summary>
+    Sub AssertRemembered(closer As DialogCloser, user As String, password As String)
+        Dim saved = Path.Combine(StartupDir, "rem.lst")
+        Assert.DoesNotContain(password, File.ReadAllText(saved))
+        StartForm1(closer)
+        Assert.Equal({user, password}, {MyProject.Forms.Base_station_frm.net_usr.Text, MyProject.Forms.Base_station_frm.net_pass.Text})
+        File.Delete(saved)
     End Sub
 
     <Fact>
@@ -291,6 +302,9 @@ Public Class NetworkTests
             Dim dialog = SmartNet(closer, "wrong")
             Assert.True(closer.Saw("an unexpected error occurred"))
             Assert.True(dialog.Get_cors_btn.Enabled)
+            dialog.apc_text.Text = ""
+            dialog.Get_cors_btn.PerformClick()
+            Assert.True(closer.Saw("Invalid phase center"))
             MyProject.Forms.Form1.rover_cords = {140.0, -20.0}
             SmartNet(closer, "smartnet-demo")
             Assert.True(closer.Saw("There is no base station data available for this site"))
@@ -314,12 +328,14 @@ Public Class NetworkTests
             Dim main = PastFlight(35.68, 139.76, 30)
             ' An earlier request's folder on the server: the new one is made beside it.
             Directory.CreateDirectory(Path.Combine(NetRoot, "ftp", "JENOBA", "USER_demo", "20000101000000"))
+            MyProject.Forms.Base_station_frm.j_rembox.Checked = True
             Dim dialog = Vrs("demo")
             Assert.Equal("""" & main.cors_dir & "_VRS\vrs.18o""", main.base_rinex)
             Assert.Equal("0", dialog.BaseHeight.Text)
             Dim got = Directory.GetFiles(main.cors_dir & "_VRS", "vrs.18?")
             Assert.Equal(3, got.Length)
             AssertSolved(main, got, dialog)
+            AssertRemembered(closer, "demo", dialog.jpass_txt.Text)
         End Using
     End Sub
 
