@@ -99,98 +99,96 @@ Partial Public Class Base_station_frm
                     ' Only the first 30 lines are read. Both TIME OF FIRST OBS and TIME OF LAST
                     ' OBS must appear within them, or the span label stays empty.
                     fs = My.Computer.FileSystem.OpenTextFileReader(ufile.Substring(0, ufile.Length - 4) & ".obs")
-                    Try
-                        Do While fs.Peek() <> -1
-                            aa = aa + 1
-                            If aa > 30 Then Exit Do
+                    Do While fs.Peek() <> -1
+                        aa = aa + 1
+                        If aa > 30 Then Exit Do
 
-                            line = fs.ReadLine
-                            If line.Contains("TIME OF FIRST OBS") Then
-                                ' Collapsing runs of spaces lets Split(" ") give one field per token.
-                                ' The leading space survives, so vals(0) is empty and the year is
-                                ' vals(1). For example, "  2021     3    15    10    20   30.0000000
-                                ' GPS ... TIME OF FIRST OBS" gives vals(1)="2021" and
-                                ' vals(6)="30.0000000".
-                                Do While InStr(line, "  ", CompareMethod.Binary) <> 0
-                                    line = Replace(line, "  ", " ")
-                                Loop
-                                vals = line.Split(" ")
-                                ' Double.TryParse uses the current culture. The dot is therefore
-                                ' swapped for the local separator, so "30.0000000" becomes
-                                ' "30,0000000" where the separator is a comma.
-                                If Form1.decimal_char <> "." Then
-                                    vals(6) = vals(6).replace(".", Form1.decimal_char)
-                                End If
-                                ' A failed TryParse leaves dummy at 0. A month or day of 0 then makes
-                                ' New DateTime throw, which is handled by the Catch.
-                                Double.TryParse(vals(1), dummy)
-                                yr = dummy
-                                Double.TryParse(vals(2), dummy)
-                                mo = dummy
-                                Double.TryParse(vals(3), dummy)
-                                dy = dummy
-                                Double.TryParse(vals(4), dummy)
-                                hr = dummy
-                                Double.TryParse(vals(5), dummy)
-                                mi = dummy
-                                Double.TryParse(vals(6), dummy)
-                                sc = dummy
-                                ' Assigning the Double to an Integer rounds it, so 59.6 s becomes 60.
-                                ' DateTime rejects 60 seconds, so it is clamped to 59.
-                                If sc = 60 Then sc = 59
-                                ' DateTime comparison ignores Kind and compares ticks only, so
-                                ' Form1.t_start must be on the same time scale as these header times.
-                                start_time = New DateTime(yr, mo, dy, hr, mi, sc, DateTimeKind.Utc)
-                                ' The label built below uses the flight's t_start, converted to local
-                                ' time.
-                                local_time = Form1.t_start.ToLocalTime()
+                        line = fs.ReadLine
+                        If line.Contains("TIME OF FIRST OBS") Then
+                            ' Collapsing runs of spaces lets Split(" ") give one field per token.
+                            ' The leading space survives, so vals(0) is empty and the year is
+                            ' vals(1). For example, "  2021     3    15    10    20   30.0000000
+                            ' GPS ... TIME OF FIRST OBS" gives vals(1)="2021" and
+                            ' vals(6)="30.0000000".
+                            Do While InStr(line, "  ", CompareMethod.Binary) <> 0
+                                line = Replace(line, "  ", " ")
+                            Loop
+                            vals = line.Split(" ")
+                            ' Double.TryParse uses the current culture. The dot is therefore
+                            ' swapped for the local separator, so "30.0000000" becomes
+                            ' "30,0000000" where the separator is a comma.
+                            If Form1.decimal_char <> "." Then
+                                vals(6) = vals(6).replace(".", Form1.decimal_char)
                             End If
+                            ' A failed TryParse leaves dummy at 0. A month or day of 0 then makes
+                            ' New DateTime throw, which is handled by the Catch.
+                            Double.TryParse(vals(1), dummy)
+                            yr = dummy
+                            Double.TryParse(vals(2), dummy)
+                            mo = dummy
+                            Double.TryParse(vals(3), dummy)
+                            dy = dummy
+                            Double.TryParse(vals(4), dummy)
+                            hr = dummy
+                            Double.TryParse(vals(5), dummy)
+                            mi = dummy
+                            Double.TryParse(vals(6), dummy)
+                            sc = dummy
+                            ' Assigning the Double to an Integer rounds it, so 59.6 s becomes 60.
+                            ' DateTime rejects 60 seconds, so it is clamped to 59.
+                            If sc = 60 Then sc = 59
+                            ' DateTime comparison ignores Kind and compares ticks only, so
+                            ' Form1.t_start must be on the same time scale as these header times.
+                            start_time = New DateTime(yr, mo, dy, hr, mi, sc, DateTimeKind.Utc)
+                            ' The label built below uses the flight's t_start, converted to local
+                            ' time.
+                            local_time = Form1.t_start.ToLocalTime()
+                        End If
 
 
 
-                            If line.Contains("TIME OF LAST OBS") Then
-                                Do While InStr(line, "  ", CompareMethod.Binary) <> 0
-                                    line = Replace(line, "  ", " ")
-                                Loop
-                                vals = line.Split(" ")
-                                If Form1.decimal_char <> "." Then
-                                    vals(6) = vals(6).replace(".", Form1.decimal_char)
-                                End If
-                                Double.TryParse(vals(1), dummy)
-                                yr = dummy
-                                Double.TryParse(vals(2), dummy)
-                                mo = dummy
-                                Double.TryParse(vals(3), dummy)
-                                dy = dummy
-                                Double.TryParse(vals(4), dummy)
-                                hr = dummy
-                                Double.TryParse(vals(5), dummy)
-                                mi = dummy
-                                Double.TryParse(vals(6), dummy)
-                                sc = dummy
-                                If sc = 60 Then sc = 59
-                                end_time = New DateTime(yr, mo, dy, hr, mi, sc, DateTimeKind.Utc)
-                                local_time2 = Form1.t_end.ToLocalTime()
-                                Form1.base_time_labl.Text = local_time.ToString("yyyy.M.d HH:mm") & " to " & local_time2.ToString("yyyy.M.d HH:mm")
+                        If line.Contains("TIME OF LAST OBS") Then
+                            Do While InStr(line, "  ", CompareMethod.Binary) <> 0
+                                line = Replace(line, "  ", " ")
+                            Loop
+                            vals = line.Split(" ")
+                            If Form1.decimal_char <> "." Then
+                                vals(6) = vals(6).replace(".", Form1.decimal_char)
+                            End If
+                            Double.TryParse(vals(1), dummy)
+                            yr = dummy
+                            Double.TryParse(vals(2), dummy)
+                            mo = dummy
+                            Double.TryParse(vals(3), dummy)
+                            dy = dummy
+                            Double.TryParse(vals(4), dummy)
+                            hr = dummy
+                            Double.TryParse(vals(5), dummy)
+                            mi = dummy
+                            Double.TryParse(vals(6), dummy)
+                            sc = dummy
+                            If sc = 60 Then sc = 59
+                            end_time = New DateTime(yr, mo, dy, hr, mi, sc, DateTimeKind.Utc)
+                            local_time2 = Form1.t_end.ToLocalTime()
+                            Form1.base_time_labl.Text = local_time.ToString("yyyy.M.d HH:mm") & " to " & local_time2.ToString("yyyy.M.d HH:mm")
 
-                                ' Only the base end is checked against the flight start. A base log
-                                ' ending at 09:59 for a flight starting at 10:00 triggers the message.
-                                ' Exit Sub then skips the graph, the button image and the
-                                ' process-button logic at the end.
-                                If Form1.t_start <= end_time Then
-                                Else
-                                    MessageBox.Show("Base station rinex file start/stop time does not cover this mission's start/stop time.")
-                                    Exit Sub
-                                End If
-
-                                Exit Do
+                            ' Only the base end is checked against the flight start. A base log
+                            ' ending at 09:59 for a flight starting at 10:00 triggers the message.
+                            ' Exit Sub then skips the graph, the button image and the
+                            ' process-button logic at the end.
+                            If Form1.t_start <= end_time Then
                             Else
-                                Form1.base_time_labl.Text = ""
+                                MessageBox.Show("Base station rinex file start/stop time does not cover this mission's start/stop time.")
+                                fs.Close()
+                                Exit Sub
                             End If
-                        Loop
-                    Finally
-                        fs.Close()
-                    End Try
+
+                            Exit Do
+                        Else
+                            Form1.base_time_labl.Text = ""
+                        End If
+                    Loop
+                    fs.Close()
 
 
                     draw_graph(start_time, end_time)
@@ -257,78 +255,76 @@ Partial Public Class Base_station_frm
                     Dim local_time2 As DateTime
 
                     fs = My.Computer.FileSystem.OpenTextFileReader(ufile.Substring(0, ufile.Length - 4) & ".obs")
-                    Try
-                        Do While fs.Peek() <> -1
-                            aa = aa + 1
-                            If aa > 30 Then Exit Do
+                    Do While fs.Peek() <> -1
+                        aa = aa + 1
+                        If aa > 30 Then Exit Do
 
-                            line = fs.ReadLine
-                            If line.Contains("TIME OF FIRST OBS") Then
-                                Do While InStr(line, "  ", CompareMethod.Binary) <> 0
-                                    line = Replace(line, "  ", " ")
-                                Loop
-                                vals = line.Split(" ")
-                                If Form1.decimal_char <> "." Then
-                                    vals(6) = vals(6).replace(".", Form1.decimal_char)
-                                End If
-                                Double.TryParse(vals(1), dummy)
-                                yr = dummy
-                                Double.TryParse(vals(2), dummy)
-                                mo = dummy
-                                Double.TryParse(vals(3), dummy)
-                                dy = dummy
-                                Double.TryParse(vals(4), dummy)
-                                hr = dummy
-                                Double.TryParse(vals(5), dummy)
-                                mi = dummy
-                                Double.TryParse(vals(6), dummy)
-                                sc = dummy
-                                If sc = 60 Then sc = 59
-                                start_time = New DateTime(yr, mo, dy, hr, mi, sc, DateTimeKind.Utc)
-                                local_time = Form1.t_start.ToLocalTime()
+                        line = fs.ReadLine
+                        If line.Contains("TIME OF FIRST OBS") Then
+                            Do While InStr(line, "  ", CompareMethod.Binary) <> 0
+                                line = Replace(line, "  ", " ")
+                            Loop
+                            vals = line.Split(" ")
+                            If Form1.decimal_char <> "." Then
+                                vals(6) = vals(6).replace(".", Form1.decimal_char)
                             End If
+                            Double.TryParse(vals(1), dummy)
+                            yr = dummy
+                            Double.TryParse(vals(2), dummy)
+                            mo = dummy
+                            Double.TryParse(vals(3), dummy)
+                            dy = dummy
+                            Double.TryParse(vals(4), dummy)
+                            hr = dummy
+                            Double.TryParse(vals(5), dummy)
+                            mi = dummy
+                            Double.TryParse(vals(6), dummy)
+                            sc = dummy
+                            If sc = 60 Then sc = 59
+                            start_time = New DateTime(yr, mo, dy, hr, mi, sc, DateTimeKind.Utc)
+                            local_time = Form1.t_start.ToLocalTime()
+                        End If
 
 
 
-                            If line.Contains("TIME OF LAST OBS") Then
-                                Do While InStr(line, "  ", CompareMethod.Binary) <> 0
-                                    line = Replace(line, "  ", " ")
-                                Loop
-                                vals = line.Split(" ")
-                                If Form1.decimal_char <> "." Then
-                                    vals(6) = vals(6).replace(".", Form1.decimal_char)
-                                End If
-                                Double.TryParse(vals(1), dummy)
-                                yr = dummy
-                                Double.TryParse(vals(2), dummy)
-                                mo = dummy
-                                Double.TryParse(vals(3), dummy)
-                                dy = dummy
-                                Double.TryParse(vals(4), dummy)
-                                hr = dummy
-                                Double.TryParse(vals(5), dummy)
-                                mi = dummy
-                                Double.TryParse(vals(6), dummy)
-                                sc = dummy
-                                If sc = 60 Then sc = 59
-                                end_time = New DateTime(yr, mo, dy, hr, mi, sc, DateTimeKind.Utc)
-                                local_time2 = Form1.t_end.ToLocalTime()
-                                Form1.base_time_labl.Text = local_time.ToString("yyyy.M.d HH:mm") & " to " & local_time2.ToString("yyyy.M.d HH:mm")
+                        If line.Contains("TIME OF LAST OBS") Then
+                            Do While InStr(line, "  ", CompareMethod.Binary) <> 0
+                                line = Replace(line, "  ", " ")
+                            Loop
+                            vals = line.Split(" ")
+                            If Form1.decimal_char <> "." Then
+                                vals(6) = vals(6).replace(".", Form1.decimal_char)
+                            End If
+                            Double.TryParse(vals(1), dummy)
+                            yr = dummy
+                            Double.TryParse(vals(2), dummy)
+                            mo = dummy
+                            Double.TryParse(vals(3), dummy)
+                            dy = dummy
+                            Double.TryParse(vals(4), dummy)
+                            hr = dummy
+                            Double.TryParse(vals(5), dummy)
+                            mi = dummy
+                            Double.TryParse(vals(6), dummy)
+                            sc = dummy
+                            If sc = 60 Then sc = 59
+                            end_time = New DateTime(yr, mo, dy, hr, mi, sc, DateTimeKind.Utc)
+                            local_time2 = Form1.t_end.ToLocalTime()
+                            Form1.base_time_labl.Text = local_time.ToString("yyyy.M.d HH:mm") & " to " & local_time2.ToString("yyyy.M.d HH:mm")
 
-                                If Form1.t_start <= end_time Then
-                                Else
-                                    MessageBox.Show("Base station rinex file start/stop time does not cover this mission's start/stop time.")
-                                    Exit Sub
-                                End If
-
-                                Exit Do
+                            If Form1.t_start <= end_time Then
                             Else
-                                Form1.base_time_labl.Text = ""
+                                MessageBox.Show("Base station rinex file start/stop time does not cover this mission's start/stop time.")
+                                fs.Close()
+                                Exit Sub
                             End If
-                        Loop
-                    Finally
-                        fs.Close()
-                    End Try
+
+                            Exit Do
+                        Else
+                            Form1.base_time_labl.Text = ""
+                        End If
+                    Loop
+                    fs.Close()
 
 
                     draw_graph(start_time, end_time)
@@ -376,79 +372,77 @@ Partial Public Class Base_station_frm
                     Dim local_time2 As DateTime
 
                     fs = My.Computer.FileSystem.OpenTextFileReader(ufile.Substring(0, ufile.Length - 4) & ".obs")
-                    Try
-                        Do While fs.Peek() <> -1
-                            aa = aa + 1
-                            If aa > 30 Then Exit Do
+                    Do While fs.Peek() <> -1
+                        aa = aa + 1
+                        If aa > 30 Then Exit Do
 
-                            line = fs.ReadLine
-                            If line.Contains("TIME OF FIRST OBS") Then
-                                Do While InStr(line, "  ", CompareMethod.Binary) <> 0
-                                    line = Replace(line, "  ", " ")
-                                Loop
-                                vals = line.Split(" ")
-                                If Form1.decimal_char <> "." Then
-                                    vals(6) = vals(6).replace(".", Form1.decimal_char)
-                                End If
-                                Double.TryParse(vals(1), dummy)
-                                yr = dummy
-                                Double.TryParse(vals(2), dummy)
-                                mo = dummy
-                                Double.TryParse(vals(3), dummy)
-                                dy = dummy
-                                Double.TryParse(vals(4), dummy)
-                                hr = dummy
-                                Double.TryParse(vals(5), dummy)
-                                mi = dummy
-                                Double.TryParse(vals(6), dummy)
-                                sc = dummy
-                                If sc = 60 Then sc = 59
-                                start_time = New DateTime(yr, mo, dy, hr, mi, sc, DateTimeKind.Utc)
-                                ' The label in this branch shows the base log's own span in local
-                                ' time.
-                                local_time = start_time.ToLocalTime()
+                        line = fs.ReadLine
+                        If line.Contains("TIME OF FIRST OBS") Then
+                            Do While InStr(line, "  ", CompareMethod.Binary) <> 0
+                                line = Replace(line, "  ", " ")
+                            Loop
+                            vals = line.Split(" ")
+                            If Form1.decimal_char <> "." Then
+                                vals(6) = vals(6).replace(".", Form1.decimal_char)
                             End If
+                            Double.TryParse(vals(1), dummy)
+                            yr = dummy
+                            Double.TryParse(vals(2), dummy)
+                            mo = dummy
+                            Double.TryParse(vals(3), dummy)
+                            dy = dummy
+                            Double.TryParse(vals(4), dummy)
+                            hr = dummy
+                            Double.TryParse(vals(5), dummy)
+                            mi = dummy
+                            Double.TryParse(vals(6), dummy)
+                            sc = dummy
+                            If sc = 60 Then sc = 59
+                            start_time = New DateTime(yr, mo, dy, hr, mi, sc, DateTimeKind.Utc)
+                            ' The label in this branch shows the base log's own span in local
+                            ' time.
+                            local_time = start_time.ToLocalTime()
+                        End If
 
-                            If line.Contains("TIME OF LAST OBS") Then
-                                Do While InStr(line, "  ", CompareMethod.Binary) <> 0
-                                    line = Replace(line, "  ", " ")
-                                Loop
-                                vals = line.Split(" ")
-                                If Form1.decimal_char <> "." Then
-                                    vals(6) = vals(6).replace(".", Form1.decimal_char)
-                                End If
-                                Double.TryParse(vals(1), dummy)
-                                yr = dummy
-                                Double.TryParse(vals(2), dummy)
-                                mo = dummy
-                                Double.TryParse(vals(3), dummy)
-                                dy = dummy
-                                Double.TryParse(vals(4), dummy)
-                                hr = dummy
-                                Double.TryParse(vals(5), dummy)
-                                mi = dummy
-                                Double.TryParse(vals(6), dummy)
-                                sc = dummy
-                                If sc = 60 Then sc = 59
-                                end_time = New DateTime(yr, mo, dy, hr, mi, sc, DateTimeKind.Utc)
-                                local_time2 = end_time.ToLocalTime()
-                                Form1.base_time_labl.Text = local_time.ToString("yyyy.M.d HH:mm") & " to " & local_time2.ToString("yyyy.M.d HH:mm")
-                                If Form1.t_start <= end_time Then
-                                Else
-                                    MessageBox.Show("Base station rinex file start/stop time does not cover this mission's start/stop time.")
-                                    Ok_btn.Enabled = True
-                                    Exit Sub
-                                End If
-
-
-                                Exit Do
+                        If line.Contains("TIME OF LAST OBS") Then
+                            Do While InStr(line, "  ", CompareMethod.Binary) <> 0
+                                line = Replace(line, "  ", " ")
+                            Loop
+                            vals = line.Split(" ")
+                            If Form1.decimal_char <> "." Then
+                                vals(6) = vals(6).replace(".", Form1.decimal_char)
+                            End If
+                            Double.TryParse(vals(1), dummy)
+                            yr = dummy
+                            Double.TryParse(vals(2), dummy)
+                            mo = dummy
+                            Double.TryParse(vals(3), dummy)
+                            dy = dummy
+                            Double.TryParse(vals(4), dummy)
+                            hr = dummy
+                            Double.TryParse(vals(5), dummy)
+                            mi = dummy
+                            Double.TryParse(vals(6), dummy)
+                            sc = dummy
+                            If sc = 60 Then sc = 59
+                            end_time = New DateTime(yr, mo, dy, hr, mi, sc, DateTimeKind.Utc)
+                            local_time2 = end_time.ToLocalTime()
+                            Form1.base_time_labl.Text = local_time.ToString("yyyy.M.d HH:mm") & " to " & local_time2.ToString("yyyy.M.d HH:mm")
+                            If Form1.t_start <= end_time Then
                             Else
-                                Form1.base_time_labl.Text = ""
+                                MessageBox.Show("Base station rinex file start/stop time does not cover this mission's start/stop time.")
+                                fs.Close()
+                                Ok_btn.Enabled = True
+                                Exit Sub
                             End If
-                        Loop
-                    Finally
-                        fs.Close()
-                    End Try
+
+
+                            Exit Do
+                        Else
+                            Form1.base_time_labl.Text = ""
+                        End If
+                    Loop
+                    fs.Close()
 
 
                     draw_graph(start_time, end_time)
