@@ -179,6 +179,7 @@ Partial Public Class Base_station_frm
                             If Form1.t_start <= end_time Then
                             Else
                                 MessageBox.Show("Base station rinex file start/stop time does not cover this mission's start/stop time.")
+                                fs.Close()
                                 Exit Sub
                             End If
 
@@ -196,6 +197,8 @@ Partial Public Class Base_station_frm
                 Catch ex As Exception
                     Form1.time_label_gps.Text = ""
                     Form1.base_btn.BackgroundImage = My.Resources.btn
+                    Form1.base_rinex = ""
+                    MessageBox.Show("Unable to convert this file", "Error")
                 End Try
 
 
@@ -312,6 +315,7 @@ Partial Public Class Base_station_frm
                             If Form1.t_start <= end_time Then
                             Else
                                 MessageBox.Show("Base station rinex file start/stop time does not cover this mission's start/stop time.")
+                                fs.Close()
                                 Exit Sub
                             End If
 
@@ -330,6 +334,8 @@ Partial Public Class Base_station_frm
                 Catch ex As Exception
                     Form1.time_label_gps.Text = ""
                     Form1.base_btn.BackgroundImage = My.Resources.btn
+                    Form1.base_rinex = ""
+                    MessageBox.Show("Unable to convert this file", "Error")
                 End Try
 
             ElseIf (ufile.ToLower.Contains(".dat")) Then
@@ -341,7 +347,7 @@ Partial Public Class Base_station_frm
                     Ok_btn.Enabled = False
                     ' Both file times are set to Form1.firstMarkTime before the RTCM3 conversion.
                     File.SetCreationTimeUtc(ufile, Form1.firstMarkTime)
-                    File.SetLastWriteTime(ufile, Form1.firstMarkTime)
+                    File.SetLastWriteTimeUtc(ufile, Form1.firstMarkTime)
                     ' The converter path here is absolute, from StartupPath. No -ts/-te window is
                     ' passed.
                     CreateObject("Wscript.shell").Run("""" & Windows.Forms.Application.StartupPath & "\bin\convbin.exe"" " & "-r rtcm3 -v 3.03" & " -od -os -oi -ot -ol " & """" & ufile & """", 0, True)
@@ -425,6 +431,8 @@ Partial Public Class Base_station_frm
                             If Form1.t_start <= end_time Then
                             Else
                                 MessageBox.Show("Base station rinex file start/stop time does not cover this mission's start/stop time.")
+                                fs.Close()
+                                Ok_btn.Enabled = True
                                 Exit Sub
                             End If
 
@@ -454,7 +462,9 @@ Partial Public Class Base_station_frm
 
                     Form1.geo_cnt = 0
                 Catch ex As Exception
-
+                    Form1.base_rinex = ""
+                    Ok_btn.Enabled = True
+                    MessageBox.Show("Unable to convert this file", "Error")
                 End Try
 
             ElseIf OpenFileDialog2.FileNames.Count > 1 Then
