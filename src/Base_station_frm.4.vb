@@ -79,7 +79,7 @@ Partial Public Class Base_station_frm
             ' the flight crosses midnight, leaves both flags False.
             If ed_hour - st_hour = 0 Then hr1 = False : hr2 = False
             If ed_hour - st_hour = 1 Then hr1 = True : hr2 = False : hr_1 = findhour(st_hour + 1)
-            If ed_hour - st_hour = 2 Then hr1 = True : hr2 = True : hr_2 = findhour(st_hour + 2)
+            If ed_hour - st_hour = 2 Then hr1 = True : hr2 = True : hr_1 = findhour(st_hour + 1) : hr_2 = findhour(st_hour + 2)
             base_station_name = base_station_name.ToLower
             Dim yr_2digit, flnm_zero, flnm_1, flnm_2, flnm_gz1, flnm_gz2 As String
             ' "2021" gives "21".
@@ -156,47 +156,50 @@ Partial Public Class Base_station_frm
                         ' scanned for antenna data.
                         For Each f As String In My.Computer.FileSystem.GetFiles(Form1.cors_dir & "_CORS_US")
                             If f.Contains(mycorsyear_2digit & "o") Then
-                                Dim corsrnx As StreamReader = My.Computer.FileSystem.OpenTextFileReader(f)
-                                While corsrnx.Peek <> -1 'review rinex file for offsets
-                                    Dim line As String
-                                    line = corsrnx.ReadLine
-                                    If line.Contains("ANT # / TYPE") Then
-                                        While (InStr(line, "  "))
-                                            line = Replace(line, "  ", " ")
-                                        End While
-                                        ' ant(1) and ant(2) are the second and third
-                                        ' space-separated tokens, joined with a comma into the
-                                        ' anttype field before find_apc is called.
-                                        Dim ant() As String = line.Split(" ")
-                                        anttype = ant(1) & "," & ant(2)
-                                        find_apc()
-                                    End If
-                                    If line.Contains("DELTA H/E/N") Then
-                                        While (InStr(line, "  "))
-                                            line = Replace(line, "  ", " ")
-                                        End While
-                                        Dim str = line.Split(" ")
-                                        ' After the runs of spaces collapse, a header line that
-                                        ' starts with blanks splits with an empty first token. For
-                                        ' example "      1.5000      0.0000      0.0000   ANTENNA:
-                                        ' DELTA H/E/N" gives "", "1.5000", "0.0000", …, so str(1)
-                                        ' is the height value 1.5.
-                                        Dim ant_delta_height As Double = Double.Parse(str(1))
-                                        BaseHeight.Text = ant_delta_height
-                                        ' Reading stops at the first DELTA H/E/N line, so an ANT #
-                                        ' / TYPE line that comes after it in the file is never
-                                        ' read.
-                                        Exit While
-                                    End If
-                                End While
-                                corsrnx.Close()
+                                Using corsrnx As StreamReader = My.Computer.FileSystem.OpenTextFileReader(f)
+                                    While corsrnx.Peek <> -1 'review rinex file for offsets
+                                        Dim line As String
+                                        line = corsrnx.ReadLine
+                                        If line.Contains("ANT # / TYPE") Then
+                                            While (InStr(line, "  "))
+                                                line = Replace(line, "  ", " ")
+                                            End While
+                                            ' ant(1) and ant(2) are the second and third
+                                            ' space-separated tokens, joined with a comma into the
+                                            ' anttype field before find_apc is called.
+                                            Dim ant() As String = line.Split(" ")
+                                            anttype = ant(1) & "," & ant(2)
+                                            find_apc()
+                                        End If
+                                        If line.Contains("DELTA H/E/N") Then
+                                            While (InStr(line, "  "))
+                                                line = Replace(line, "  ", " ")
+                                            End While
+                                            Dim str = line.Split(" ")
+                                            ' After the runs of spaces collapse, a header line that
+                                            ' starts with blanks splits with an empty first token. For
+                                            ' example "      1.5000      0.0000      0.0000   ANTENNA:
+                                            ' DELTA H/E/N" gives "", "1.5000", "0.0000", …, so str(1)
+                                            ' is the height value 1.5.
+                                            Dim ant_delta_height As Double = Double.Parse(str(1))
+                                            BaseHeight.Text = ant_delta_height
+                                            ' Reading stops at the first DELTA H/E/N line, so an ANT #
+                                            ' / TYPE line that comes after it in the file is never
+                                            ' read.
+                                            Exit While
+                                        End If
+                                    End While
+                                End Using
                             End If
                         Next
                     Catch ex As Exception
                         getcors_btn.Enabled = True
                         Label1.Visible = False
+                        MessageBox.Show("Unable to read the antenna type and height from the station's RINEX header, please enter them before processing.", "Warning")
+                        Exit Sub
                     End Try
-                    ' The form closes even if reading the header failed.
+                    ' The form closes once the header has been read; if reading it failed, the form
+                    ' stays open for the antenna type and height.
                     Me.Close()
                 End If
             Else
@@ -336,29 +339,34 @@ DOWNLOAD_HTTPS:
                 Form1.nav_rinex = Chr(34) & Form1.cors_dir & "_VRS\vrs.18n" & Chr(34) & " " & Chr(34) & Form1.cors_dir & "_VRS\vrs.18g" & Chr(34)
                 Form1.is_nav = True
                 BaseLog.Text = Chr(34) & Form1.cors_dir & "_VRS\vrs.18o" & Chr(34)
-                Dim vrsrnx As StreamReader = My.Computer.FileSystem.OpenTextFileReader(Form1.cors_dir & "_VRS\vrs.18o")
-                While vrsrnx.Peek <> -1 'review rinex file for offsets
-                    Dim line As String
-                    line = vrsrnx.ReadLine
-                    If line.Contains("ANT # / TYPE") Then
-                        While (InStr(line, "  "))
-                            line = Replace(line, "  ", " ")
+                Try
+                    Using vrsrnx As StreamReader = My.Computer.FileSystem.OpenTextFileReader(Form1.cors_dir & "_VRS\vrs.18o")
+                        While vrsrnx.Peek <> -1 'review rinex file for offsets
+                            Dim line As String
+                            line = vrsrnx.ReadLine
+                            If line.Contains("ANT # / TYPE") Then
+                                While (InStr(line, "  "))
+                                    line = Replace(line, "  ", " ")
+                                End While
+                                Dim ant() As String = line.Split(" ")
+                                anttype = ant(1) & "," & ant(2)
+                                find_apc()
+                            End If
+                            If line.Contains("DELTA H/E/N") Then
+                                While (InStr(line, "  "))
+                                    line = Replace(line, "  ", " ")
+                                End While
+                                Dim str = line.Split(" ")
+                                Dim ant_delta_height As Double = Double.Parse(str(1))
+                                BaseHeight.Text = ant_delta_height
+                                Exit While
+                            End If
                         End While
-                        Dim ant() As String = line.Split(" ")
-                        anttype = ant(1) & "," & ant(2)
-                        find_apc()
-                    End If
-                    If line.Contains("DELTA H/E/N") Then
-                        While (InStr(line, "  "))
-                            line = Replace(line, "  ", " ")
-                        End While
-                        Dim str = line.Split(" ")
-                        Dim ant_delta_height As Double = Double.Parse(str(1))
-                        BaseHeight.Text = ant_delta_height
-                        Exit While
-                    End If
-                End While
-                vrsrnx.Close()
+                    End Using
+                Catch ex As Exception
+                    MessageBox.Show("VRSファイルのヘッダーからアンテナの種類と高さを読み取れませんでした。処理の前に入力してください。")
+                    Exit Sub
+                End Try
 
                 ' Setting the box to False and then True raises CheckedChanged even when it was
                 ' already checked.

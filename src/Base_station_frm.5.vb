@@ -87,7 +87,7 @@ Partial Public Class Base_station_frm
 
             System.IO.Compression.ZipFile.CreateFromDirectory(home_dir, Form1.cors_dir + "_VRS\data.zip") 'end compress
 
-            If Not jpass_txt.Text = "<PASSWORD>" Then
+            If Not jpass_txt.Text = System.Configuration.ConfigurationManager.AppSettings("VrsPassword") Then
                 MessageBox.Show("間違ったパスワード！")
                 Label16.Visible = False
                 Return -2
@@ -136,6 +136,7 @@ Partial Public Class Base_station_frm
                                 For Each foundFile In IO.Directory.GetFiles(Form1.cors_dir + "_VRS")
                                     My.Computer.FileSystem.DeleteFile(foundFile)
                                 Next
+                                Dim tries As Integer = 0
                                 Do
                                     download_jftp("USER_" + juser_txt.Text + "/" + t_start + "/result.zip", Form1.cors_dir + "_VRS\result.zip")
                                     Try
@@ -146,6 +147,8 @@ Partial Public Class Base_station_frm
                                         For Each foundFile In IO.Directory.GetFiles(Form1.cors_dir + "_VRS")
                                             My.Computer.FileSystem.DeleteFile(foundFile)
                                         Next
+                                        tries = tries + 1
+                                        If tries >= 5 Then Throw
                                         System.Threading.Thread.Sleep(5000)
                                         Continue Do
 
@@ -183,7 +186,7 @@ Partial Public Class Base_station_frm
                 jftp.chdir("USER_" + juser_txt.Text)
                 jftp.chdir(t_start)
             Catch e As Exception
-
+                Throw
             End Try
 
             jftp.upload(Form1.cors_dir + "_VRS\data.zip")
@@ -196,7 +199,10 @@ Partial Public Class Base_station_frm
             jftp.upload(Form1.cors_dir + "_VRS\" + t_start + ".state")
             Dim ii As Integer = 0
             Dim found_qc As Boolean = False
-            System.Threading.Thread.Sleep(65000)
+            For w = 1 To 650
+                System.Threading.Thread.Sleep(100)
+                Application.DoEvents()
+            Next
             Do
                 ii = ii + 1
                 jftp.close()
@@ -218,7 +224,10 @@ Partial Public Class Base_station_frm
 
                 Else
 
-                    System.Threading.Thread.Sleep(12000)
+                    For w = 1 To 120
+                        System.Threading.Thread.Sleep(100)
+                        Application.DoEvents()
+                    Next
 
                 End If
 
@@ -264,6 +273,7 @@ Partial Public Class Base_station_frm
 
                         Try
 
+                            Dim tries As Integer = 0
                             Do
                                 download_jftp("USER_" + juser_txt.Text + "/" + t_start + "/result.zip", Form1.cors_dir + "_VRS\result.zip")
                                 Try
@@ -274,6 +284,8 @@ Partial Public Class Base_station_frm
                                     For Each foundFile In IO.Directory.GetFiles(Form1.cors_dir + "_VRS")
                                         My.Computer.FileSystem.DeleteFile(foundFile)
                                     Next
+                                    tries = tries + 1
+                                    If tries >= 5 Then Throw
                                     System.Threading.Thread.Sleep(5000)
                                     Continue Do
 
@@ -304,9 +316,14 @@ Partial Public Class Base_station_frm
                     Exit Do
                 Else
 
-                    System.Threading.Thread.Sleep(12000)
+                    For w = 1 To 120
+                        System.Threading.Thread.Sleep(100)
+                        Application.DoEvents()
+                    Next
                 End If
             Loop
+            ' No result came in time: that is an error, not a success.
+            Throw New TimeoutException()
 
 
             adj_ecef(0) = p_lat
@@ -329,7 +346,7 @@ Partial Public Class Base_station_frm
         Try
             Dim request As FtpWebRequest = WebRequest.Create("ftp://ftp.vrs-service.example/JENOBA/" + f)
 
-            request.Credentials = New NetworkCredential("<FTP_USER>", "<FTP_PASSWORD>")
+            request.Credentials = New NetworkCredential(System.Configuration.ConfigurationManager.AppSettings("VrsFtpUser"), System.Configuration.ConfigurationManager.AppSettings("VrsFtpPassword"))
             request.Method = WebRequestMethods.Ftp.DownloadFile
 
             Using rs As IO.Stream = request.GetResponse().GetResponseStream()
@@ -339,6 +356,7 @@ Partial Public Class Base_station_frm
             End Using
         Catch ex As Exception
             MessageBox.Show(ex.Message, "Download Error: ", MessageBoxButtons.OK, MessageBoxIcon.Error)
+            Throw
         End Try
     End Sub
 

@@ -28,11 +28,13 @@ Partial Public Class Base_station_frm
         Dim t2Str = Format(Form1.t_end, "yyyyMMdd").ToString
         ' TimeSpan.Hours is only the hour part (0 to 23) of the flight length, so whole days are
         ' ignored; 0 maps to a 2 h window, 1 or 2 to 3 h, and more than 2 to 4 h. These checks
-        ' must stay in this order, or a value set by one could be caught by the next.
+        ' must stay in this order, or a value set by one could be caught by the next. A window that
+        ' would end before the flight does is stretched to the hour the flight ends in.
         Dim hrDiff = (Form1.t_end - Form1.t_start).Hours
         If hrDiff > 2 Then hrDiff = 4
         If hrDiff >= 1 And hrDiff <= 2 Then hrDiff = 3
         If hrDiff = 0 Then hrDiff = 2
+        If Form1.t_start.Date.AddHours(Form1.t_start.Hour + hrDiff) < Form1.t_end Then hrDiff = Math.Ceiling((Form1.t_end - Form1.t_start.Date.AddHours(Form1.t_start.Hour)).TotalHours)
 
 
         Dim datetime1 = Format(New Date(Form1.t_start.Year, Form1.t_start.Month, Form1.t_start.Day, Form1.t_start.Hour, 0, 0, DateTimeKind.Utc), "yyyy-MM-dd HH:mm:ss")
@@ -188,7 +190,8 @@ Partial Public Class Base_station_frm
                 Me.Close()
             Catch ex As Exception
                 download_allday.Enabled = True
-
+                Label1.Visible = False
+                MessageBox.Show("Unable to download corrections for this station, please try again later.", "Info")
             End Try
         End If
 
@@ -298,8 +301,9 @@ Partial Public Class Base_station_frm
             SortGridView.Update()
             'read the nearest base stations
             Dim rownb As Integer
-            ' Copies rows 0 to 10, which are the 11 nearest stations after the sort.
-            For rownb = 0 To 10
+            ' Copies rows 0 to 10, which are the 11 nearest stations after the sort, or all of them when
+            ' there are fewer.
+            For rownb = 0 To Math.Min(10, statdis.Rows.Count - 1)
                 Allday_gridview.Rows.Add(New String() {SortGridView(0, rownb).Value, SortGridView(1, rownb).Value, SortGridView(2, rownb).Value, SortGridView(3, rownb).Value, SortGridView(4, rownb).Value})
             Next
             Allday_gridview.Rows(0).Selected = True
@@ -385,7 +389,8 @@ Partial Public Class Base_station_frm
 
             Allday_gridview.Rows(0).Selected = True
         Catch ex As Exception
-
+            show_allday_lst.Enabled = True
+            MessageBox.Show(ex.Message, "Error")
         End Try
 
     End Sub

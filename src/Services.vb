@@ -12,13 +12,13 @@ Public Class WellarelException
 End Class
 
 ''' <summary>
-''' An FTP session with the VRS service, at the host, folder and credentials that download_jftp
-''' names. chdir moves into a subfolder and fails when it does not exist; getFileList fails when no
-''' name matches its mask, as the server's NLST of a mask does.
+''' An FTP session with the VRS service, at the host and folder that download_jftp names, with the
+''' credentials of the program's settings file. chdir moves into a subfolder and fails when it does
+''' not exist; getFileList fails when no name matches its mask, as the server's NLST of a mask does.
 ''' </summary>
 Public Class FTPClass
     Private Const Root As String = "ftp://ftp.vrs-service.example/JENOBA/"
-    Private ReadOnly credentials As New NetworkCredential("<FTP_USER>", "<FTP_PASSWORD>")
+    Private ReadOnly credentials As New NetworkCredential(System.Configuration.ConfigurationManager.AppSettings("VrsFtpUser"), System.Configuration.ConfigurationManager.AppSettings("VrsFtpPassword"))
     Private folder As String = ""
 
     Private Function Request(path As String, method As String) As FtpWebRequest

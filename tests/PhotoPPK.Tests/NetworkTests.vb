@@ -202,6 +202,13 @@ Public Class NetworkTests
             Assert.Equal("""" & main.cors_dir & "_CORS_US\CORS\*""", main.base_rinex)
             Dim got = Directory.GetFiles(main.cors_dir & "_CORS_US").Where(Function(f) Not f.EndsWith(".gz")).ToArray()
             AssertSolved(main, got, dialog)
+            ' A flight over two clock hours of today gets the hour between its first and last too.
+            main.t_end = main.t_start.AddMinutes(60)
+            main.t_start = main.t_start.AddMinutes(-15)
+            If main.t_start.Date = Date.UtcNow.Date Then
+                BaseDialog(1).getcors_btn.PerformClick()
+                Assert.Equal(3, Directory.GetFiles(main.cors_dir & "_CORS_US", "coa1*o.gz").Length)
+            End If
         End Using
     End Sub
 
@@ -226,6 +233,15 @@ Public Class NetworkTests
             Dim main = PastFlight(-27.47, 153.03, 40)
             Dim dialog = BaseDialog(2)
             dialog.allday_api.Text = "3f9a1c27d84e6b05a2c7e91f4d68b3a0"
+            ' A service with fewer sites than the eleven the list shows lists them all.
+            Dim sites = Path.Combine(NetRoot, "alldayrtk", "sites.csv"), kept = File.ReadAllText(sites)
+            Try
+                File.WriteAllLines(sites, File.ReadAllLines(sites).Take(6))
+                dialog.show_allday_lst.PerformClick()
+                Assert.Equal(5, dialog.Allday_gridview.Rows.Count)
+            Finally
+                File.WriteAllText(sites, kept)
+            End Try
             dialog.show_allday_lst.PerformClick()
             Assert.True(closer.Seen.Count = 0, String.Join(" / ", closer.Seen))
             Assert.Equal("QBN1", dialog.Allday_gridview.Item(0, 0).Value)
@@ -314,7 +330,16 @@ Public Class NetworkTests
             Dim main = PastFlight(35.68, 139.76, 30)
             ' An earlier request's folder on the server: the new one is made beside it.
             Directory.CreateDirectory(Path.Combine(NetRoot, "ftp", "JENOBA", "USER_demo", "20000101000000"))
+            ' None of this flight's: the window keeps responding while the service works (over a minute).
+            Dim request = Path.Combine(NetRoot, "ftp", "JENOBA", "USER_demo", main.t_start.ToString("yyyyMMddHHmmss"))
+            If Directory.Exists(request) Then Directory.Delete(request, True)
+            Dim ticks = 0
+            Dim beat As New Timer With {.Interval = 1000}
+            AddHandler beat.Tick, Sub() ticks += 1
+            beat.Start()
             Dim dialog = Vrs("demo")
+            beat.Dispose()
+            Assert.True(ticks >= 60, ticks.ToString())
             Assert.Equal("""" & main.cors_dir & "_VRS\vrs.18o""", main.base_rinex)
             Assert.Equal("0", dialog.BaseHeight.Text)
             Dim got = Directory.GetFiles(main.cors_dir & "_VRS", "vrs.18?")

@@ -113,6 +113,15 @@ Public Class ProgramFolder
             laid.Add(target)
         Next
         Environment.CurrentDirectory = StartupDir
+        ' The program's settings file, PhotoPPK.exe.config beside it: Mono's test host has read its
+        ' own config file already and takes no APP_CONFIG_FILE, so its domain is pointed at the
+        ' program's and the settings it read are dropped.
+        Dim setup = GetType(AppDomain).GetProperty("SetupInformationNoCopy", BindingFlags.NonPublic Or BindingFlags.Instance)
+        Dim settings = Type.GetType("System.Configuration.ConfigurationManager, System.Configuration, Version=4.0.0.0, Culture=neutral, PublicKeyToken=b03f5f7f11d50a3a")?.GetField("configSystem", BindingFlags.NonPublic Or BindingFlags.Static)?.GetValue(Nothing)
+        If setup IsNot Nothing AndAlso settings IsNot Nothing Then
+            setup.GetValue(AppDomain.CurrentDomain).ConfigurationFile = Path.Combine(source, "PhotoPPK.exe.config")
+            settings.GetType().GetField("cfg", BindingFlags.NonPublic Or BindingFlags.Instance)?.SetValue(settings, Nothing)
+        End If
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
