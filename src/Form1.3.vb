@@ -287,7 +287,7 @@ Partial Public Class Form1
             CType(Chart1.ChartAreas(0), ChartArea).AxisX.MinorGrid.LineDashStyle = System.Windows.Forms.DataVisualization.Charting.ChartDashStyle.Dot
             CType(Chart1.ChartAreas(0), ChartArea).AxisY.MinorGrid.LineDashStyle = System.Windows.Forms.DataVisualization.Charting.ChartDashStyle.Dot
             CType(Chart1.ChartAreas(0), ChartArea).AxisX.MinorGrid.LineColor = Color.LightGray
-            CType(Chart1.ChartAreas(0), ChartArea).AxisX.MinorGrid.LineColor = Color.LightGray
+            CType(Chart1.ChartAreas(0), ChartArea).AxisY.MinorGrid.LineColor = Color.LightGray
             CType(Chart1.Series(0), DataVisualization.Charting.Series).MarkerColor = Color.Red
             CType(Chart1.Series(0), DataVisualization.Charting.Series).MarkerStyle = System.Windows.Forms.DataVisualization.Charting.MarkerStyle.Circle
             ' This is the last assignment to the X minor grid colour, so Gray is the one that

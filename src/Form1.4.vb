@@ -54,10 +54,10 @@ Partial Public Class Form1
             flag2 = True
 
             ' Only the first line supplies the reference lat and long, from fields 6 and 7. With
-            ' six or fewer fields both become 0. An empty file throws here, and the outer Catch
-            ' leaves ts and ts_original unchanged.
+            ' seven or fewer fields both become 0. An empty file throws here, and the outer Catch
+            ' says so and leaves ts and ts_original unchanged.
             myString = Event_mrk(0).split(Chr(9))
-            If myString.Length > 6 Then
+            If myString.Length > 7 Then
                 Dim lat_string As String = myString(6).split(",")(0)
                 Dim long_string As String = myString(7).split(",")(0)
                 ' Double.Parse follows the current culture, so the file's dots are swapped for its
@@ -102,9 +102,9 @@ Partial Public Class Form1
                     ' The events count from the start of week0, as match counts the solution's epochs.
                     Event_obj.Add(djI_time - week0 * 604800)
                     Dim gpstime As Date = New Date(1980, 1, 6, 0, 0, 0)
-                    ' Reassigned on every line, so after the loop this holds the last valid line's
-                    ' time, moved back 20 s.
-                    firstMarkTime = gpstime.AddSeconds(djI_time - 20) 'smball 30 sec fix
+                    ' Set from the first valid line only, so after the loop this holds the first
+                    ' event's time, moved back 20 s.
+                    If Event_obj.Count = 1 Then firstMarkTime = gpstime.AddSeconds(djI_time - 20) 'smball 30 sec fix
                     Try
                         ' Fields 3 to 8, each cut at its first comma, travel with the time. A line
                         ' with fewer fields throws and gets the default offsets instead.
@@ -150,7 +150,9 @@ Partial Public Class Form1
             ts_original.Clear()
             ts_original = CType(Event_obj.Clone, ArrayList)
             ts = CType(Event_obj.Clone, ArrayList)
-        Catch : End Try
+        Catch ex As Exception
+            MessageBox.Show("The MRK file could not be read: " & ex.Message, "Warning!")
+        End Try
 
     End Sub
     Private Function events_count()
@@ -453,25 +455,25 @@ Partial Public Class Form1
             geotg_form.geo_coords = coords_geo.Clone
             CS_form.geo_coords = coords_geo.Clone
         End If
-        ' Saved rows are groups of seven entries, the first being the row index. Cell values are
-        ' read from entries 0 to 6.
+        ' Saved rows are groups of seven entries, the first being the row index. Each row's cell
+        ' values are read from its own group, entries i to i + 6.
         If deleted_point_inx.Count <> 0 Then
             Dim column1, column2, column3, column4, column5, column6 As String
-            column1 = CStr(deleted_point_inx(0))
-            column2 = CStr(deleted_point_inx(1))
-            column3 = CStr(deleted_point_inx(2))
-            column4 = CStr(deleted_point_inx(3))
-            column5 = CStr(deleted_point_inx(4))
-            column6 = CStr(deleted_point_inx(5))
 
             For i = 0 To deleted_point_inx.Count - 1 Step (7)
-                DataGridView1.Rows.Insert(deleted_point_inx(i), {column1, column2, column3, column4, column5, column6, CStr(deleted_point_inx(6))})
+                column1 = CStr(deleted_point_inx(i))
+                column2 = CStr(deleted_point_inx(i + 1))
+                column3 = CStr(deleted_point_inx(i + 2))
+                column4 = CStr(deleted_point_inx(i + 3))
+                column5 = CStr(deleted_point_inx(i + 4))
+                column6 = CStr(deleted_point_inx(i + 5))
+                DataGridView1.Rows.Insert(deleted_point_inx(i), {column1, column2, column3, column4, column5, column6, CStr(deleted_point_inx(i + 6))})
                 ' Entry 2 goes first, then entries 1 and 3, matching the lat, long, height order
                 ' Insert_Click writes.
-                coords_geo.Insert(deleted_point_inx(i) * 3, deleted_point_inx(2))
-                coords_geo.Insert(deleted_point_inx(i) * 3 + 1, deleted_point_inx(1))
-                coords_geo.Insert(deleted_point_inx(i) * 3 + 2, deleted_point_inx(3))
-                Chart1.Series(0).Points.InsertXY(i, deleted_point_inx(2), deleted_point_inx(1))
+                coords_geo.Insert(deleted_point_inx(i) * 3, deleted_point_inx(i + 2))
+                coords_geo.Insert(deleted_point_inx(i) * 3 + 1, deleted_point_inx(i + 1))
+                coords_geo.Insert(deleted_point_inx(i) * 3 + 2, deleted_point_inx(i + 3))
+                Chart1.Series(0).Points.InsertXY(deleted_point_inx(i), deleted_point_inx(i + 2), deleted_point_inx(i + 1))
                 Chart1.Update()
                 DataGridView1.Update()
             Next
@@ -479,8 +481,8 @@ Partial Public Class Form1
             ' Everything saved is restored in one click, so the list is emptied.
             deleted_point_inx.RemoveRange(0, deleted_point_inx.Count)
 
-            total_events_lbl.Text = (DataGridView1.RowCount - 1).ToString
-            events_label.Text = (DataGridView1.RowCount - 1).ToString
+            total_events_lbl.Text = DataGridView1.RowCount.ToString
+            events_label.Text = DataGridView1.RowCount.ToString
             geotg_form.geo_coords = coords_geo.Clone
             CS_form.geo_coords = coords_geo.Clone
         End If

@@ -218,7 +218,7 @@ Partial Public Class Form1
                 Next
             End If
         Catch ex As Exception
-
+            MessageBox.Show("The CORS base files could not be unpacked: " & ex.Message, "Warning!")
         End Try
         'End cors update
         status.Visible = True
@@ -373,7 +373,7 @@ Partial Public Class Form1
         If decimal_char <> "." Then 'for comma separated UI
             Base_station_frm.E_cs.Text = Base_station_frm.E_cs.Text.Replace(".", decimal_char)
             Base_station_frm.N_cs.Text = Base_station_frm.N_cs.Text.Replace(".", decimal_char)
-            Base_station_frm.N_cs.Text = Base_station_frm.N_cs.Text.Replace(".", decimal_char)
+            Base_station_frm.H_cs.Text = Base_station_frm.H_cs.Text.Replace(".", decimal_char)
             Base_station_frm.BaseHeight.Text = Base_station_frm.BaseHeight.Text.Replace(".", decimal_char)
             Camera_form.lever_x.Text = Camera_form.lever_x.Text.Replace(".", decimal_char)
             Camera_form.lever_y.Text = Camera_form.lever_y.Text.Replace(".", decimal_char)

@@ -230,6 +230,8 @@ Partial Public Class Form1
                                 ' events; inter records which indices were synthesized.
                                 ts.Insert(c + 1 + event_count, ts_n_2_c)
                                 inter.Add(c + 1 + event_count)
+                                ' The synthesized image is the last matched one for the next event.
+                                ts_countup = event_count
                                 Exit Do
                             End If
                         End If

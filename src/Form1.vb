@@ -147,6 +147,7 @@ Partial Public Class Form1
                 End If
             End If
         Catch ex As Exception
+            MessageBox.Show("The processing results could not be read: " & ex.Message, "Warning!")
         End Try
     End Sub
 
@@ -233,7 +234,7 @@ Partial Public Class Form1
                 End While
                 Dim lineArray As String() = line.Split(" ")
                 If decimal_char <> "." Then
-                    lineArray(1) = lineArray(1).Replace(".", decimal_char)
+                    lineArray = line.Replace(".", decimal_char).Split(" ")
                 End If
                 ' These Dims have no initializer, so VB keeps their values from the previous loop
                 ' iteration. The Else branch relies on this to read the last epoch before the
@@ -253,7 +254,8 @@ Partial Public Class Form1
                 ' An epoch before the trigger time becomes the lower bracket. startnumber is moved
                 ' here so the next call resumes from this line, which assumes ts is in ascending
                 ' order.
-                If t1 - time < 0 Then
+                ' The last epoch is no lower bracket: a photo after it gets the fallback row below.
+                If t1 - time < 0 And i < allLines.Length - 1 Then
                     startnumber = i
                     t0 = lineArray(1)
                     Double.TryParse(lineArray(0), i0)
@@ -274,9 +276,9 @@ Partial Public Class Form1
                 Else
 
                     ' event_found0 is a field and is never cleared here. Once any earlier epoch
-                    ' has been seen, every later photo is interpolated rather than sent to the
-                    ' fallback rows.
-                    If event_found0 = True Then
+                    ' has been seen, every later photo up to the last epoch is interpolated rather
+                    ' than sent to the fallback rows.
+                    If event_found0 = True And t1 - time >= 0 Then
                         event_found = True
 
                         '------------------Original coordinates---------------

@@ -247,23 +247,34 @@ Public Class ProcessTests
     End Sub
 
     ''' <summary>
-    ''' An event before the first solution gets the MRK's own position (red, quality 3); events
-    ''' after a GPS week rollover still follow in order.
+    ''' An event before the first solution or after the last gets the MRK's own position (red,
+    ''' quality 3); events after a GPS week rollover still follow in order.
     ''' </summary>
     <Fact>
     Public Sub An_event_with_no_solution_keeps_its_MRK_position_and_the_week_rollover_keeps_order()
         Flight("--start", "2026-12-19T23:58:30")
         Dim early = "0" & vbTab & "604705.000000" & vbTab & "[2449]" & vbTab & "0,N" & vbTab & "0,E" & vbTab & "0,V" & vbTab & "-27.46980000,Lat" & vbTab & "153.02510000,Lon" & vbTab & "40.000,Ellh" & vbTab & "0.01, 0.01, 0.02" & vbTab & "50,Q"
-        File.WriteAllLines(mrk, {early}.Concat(File.ReadAllLines(mrk)))
+        Dim late = early.Replace("604705.000000", "300.000000").Replace("[2449]", "[2450]")
+        File.WriteAllLines(mrk, {early}.Concat(File.ReadAllLines(mrk)).Concat({late}))
         MrkAndBase()
         ProcessGps()
         Dim ev = Events()
         Assert.Contains(ev, Function(e) e(0) >= 2450 * 604800)
-        Assert.Equal(9, main.DataGridView1.RowCount)
+        Assert.Equal(10, main.DataGridView1.RowCount)
         Assert.Equal({"0", "-27.4698", "153.0251", "40", "0", "3", Local(2449 * 604800 + 604705 - 18, "yyyy.MM.dd HH:mm:ss")}, Row(0))
         Assert.Equal(Color.Red, main.Chart1.Series(0).Points(0).MarkerColor)
+        Assert.Equal({"9", "-27.4698", "153.0251", "40", "3", Local(2450 * 604800 + 300 - 18, "yyyy.MM.dd HH:mm:ss")}, Row(9).Where(Function(v, k) k <> 4))
+        Assert.Equal(Color.Red, main.Chart1.Series(0).Points(9).MarkerColor)
         AssertPositions(ev, 1, 0.03)
         Assert.All(Enumerable.Range(1, 8), Sub(i) Assert.Equal("0.03", Row(i)(5)))
+
+        ' A base of a later hour leaves no solution at all: the user is told so.
+        Simulate(Path.Combine(dir, "late"), "--start", "2026-12-20T06:00:00", "--minutes", "3")
+        File.Copy(Path.Combine(dir, "late", "base", "SIMB.obs"), Path.Combine(dir, "base", "SIMB.obs"), True)
+        closer.Answers("re-process") = DialogResult.OK
+        MrkAndBase()
+        ProcessGps()
+        Assert.True(closer.Saw("Warning!|The processing results could not be read"))
     End Sub
 
     <Fact>
