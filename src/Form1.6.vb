@@ -510,16 +510,17 @@ Partial Public Class Form1
 
                 ' Degrees are combined with minutes and seconds, e.g. 30 min and 36 s gives 0.5 +
                 ' 0.01 = 0.51. The sign of the degrees decides whether the fraction is added or
-                ' subtracted. For longitude, TextBox5 is used as minutes and TextBox4 as seconds.
+                ' subtracted, as typed, so 0 degrees is east or north and -0 west or south. For
+                ' longitude, TextBox5 is used as minutes and TextBox4 as seconds.
                 lat = sx / 60 + sy / 3600
 
                 lon = ssy / 60 + ssx / 3600
-                If lt > 0 Then
+                If Not Base_station_frm.TextBox1.Text.Trim.StartsWith("-") Then
                     lat = lt + lat
                 Else
                     lat = lt - lat
                 End If
-                If lg > 0 Then
+                If Not Base_station_frm.TextBox6.Text.Trim.StartsWith("-") Then
                     lon = lg + lon
                 Else
                     lon = lg - lon

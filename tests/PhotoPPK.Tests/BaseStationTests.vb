@@ -326,6 +326,27 @@ Public Class BaseStationTests
         End Using
         Dim refPos = File.ReadLines(solution).First(Function(l) l.StartsWith("% ref pos"))
         Assert.Equal({-27.4698, 153.0251, 41.5669}, refPos.Split(":"c)(1).Split({" "c}, StringSplitOptions.RemoveEmptyEntries).Select(Function(v) Math.Round(CDbl(v), 7)))
+        ' Zero degrees typed as 0 is east, as -0 is west.
+        For Each deg In {"0", "-0"}
+            InBaseDialog(Sub()
+                             b.DMS.PerformClick()
+                             b.TextBox6.Text = deg
+                             b.Ok_btn.PerformClick()
+                         End Sub)
+            Using closer As New DialogCloser()
+                main.process.PerformClick()
+                Dim solver = CType(GetType(Form1).GetField("_Plot_Process", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(main), Process)
+                Do Until solver.HasExited
+                    Application.DoEvents()
+                    Threading.Thread.Sleep(20)
+                Loop
+                Application.DoEvents()
+            End Using
+            refPos = File.ReadLines(solution).First(Function(l) l.StartsWith("% ref pos"))
+            Assert.Equal(If(deg = "0", 0.0251, -0.0251), Math.Round(CDbl(refPos.Split(":"c)(1).Split({" "c}, StringSplitOptions.RemoveEmptyEntries)(1)), 7))
+        Next
+        ' The dialog keeps its boxes for the tests after this one.
+        b.TextBox6.Text = "153"
         File.Delete(solution)
         File.Delete(Path.Combine(StartupDir, "log.ppk"))
     End Sub
