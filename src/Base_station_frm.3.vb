@@ -299,7 +299,7 @@ Partial Public Class Base_station_frm
                     ' Read data (up to 4k) from the stream
                     Dim bytes As Byte()
                     ReDim bytes(4095)
-                    Dim nSize As Int32 = myHttpWebRequest.GetResponse().GetResponseStream().Read(bytes, 0, bytes.Length)
+                    Dim nSize As Int32 = response.GetResponseStream().Read(bytes, 0, bytes.Length)
                     totalSize += nSize
 
                     If nSize = 0 Then
@@ -308,7 +308,7 @@ Partial Public Class Base_station_frm
 
                     WriteStream.Write(bytes, 0, nSize)
                 Loop
-                myHttpWebRequest.GetResponse().GetResponseStream().Close()
+                response.GetResponseStream().Close()
                 WriteStream.Close()
             End Using
             ZipFile.ExtractToDirectory(saveas, Form1.cors_dir & "_CORS\")

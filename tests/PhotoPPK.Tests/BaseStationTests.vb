@@ -325,15 +325,7 @@ Public Class BaseStationTests
                          b.Ok_btn.PerformClick()
                      End Sub)
         Dim solution = Path.Combine(StartupDir, "PPK_Out.pos")
-        Using closer As New DialogCloser()
-            main.process.PerformClick()
-            Dim solver = CType(GetType(Form1).GetField("_Plot_Process", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(main), Process)
-            Do Until solver.HasExited
-                Application.DoEvents()
-                Threading.Thread.Sleep(20)
-            Loop
-            Application.DoEvents()
-        End Using
+        ProcessAndWait()
         Dim refPos = File.ReadLines(solution).First(Function(l) l.StartsWith("% ref pos"))
         Assert.Equal({-27.4698, 153.0251, 41.5669}, refPos.Split(":"c)(1).Split({" "c}, StringSplitOptions.RemoveEmptyEntries).Select(Function(v) Math.Round(CDbl(v), 7)))
         ' Zero degrees typed as 0 is east, as -0 is west.
@@ -343,15 +335,7 @@ Public Class BaseStationTests
                              b.TextBox6.Text = deg
                              b.Ok_btn.PerformClick()
                          End Sub)
-            Using closer As New DialogCloser()
-                main.process.PerformClick()
-                Dim solver = CType(GetType(Form1).GetField("_Plot_Process", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(main), Process)
-                Do Until solver.HasExited
-                    Application.DoEvents()
-                    Threading.Thread.Sleep(20)
-                Loop
-                Application.DoEvents()
-            End Using
+            ProcessAndWait()
             refPos = File.ReadLines(solution).First(Function(l) l.StartsWith("% ref pos"))
             Assert.Equal(If(deg = "0", 0.0251, -0.0251), Math.Round(CDbl(refPos.Split(":"c)(1).Split({" "c}, StringSplitOptions.RemoveEmptyEntries)(1)), 7))
         Next
@@ -359,5 +343,18 @@ Public Class BaseStationTests
         b.TextBox6.Text = "153"
         File.Delete(solution)
         File.Delete(Path.Combine(StartupDir, "log.ppk"))
+    End Sub
+
+    ''' <summary>Presses "4. Process GPS Data" and waits until the solver has ended.</summary>
+    Private Sub ProcessAndWait()
+        Using closer As New DialogCloser()
+            main.process.PerformClick()
+            Dim solver = CType(GetType(Form1).GetField("_Plot_Process", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(main), Process)
+            Do Until solver.HasExited
+                Application.DoEvents()
+                Threading.Thread.Sleep(20)
+            Loop
+            Application.DoEvents()
+        End Using
     End Sub
 End Class
