@@ -25,7 +25,7 @@ Public Class BaseSim
     End Sub
 End Class
 
-''' <summary>J4, J5, J6, J20: the base station dialog, opened from the main window.</summary>
+''' <summary>The base station dialog, opened from the main window.</summary>
 <Collection("UI")>
 Public Class BaseStationTests
     Implements IClassFixture(Of BaseSim), IDisposable
@@ -89,7 +89,7 @@ Public Class BaseStationTests
     End Function
 
     <Fact>
-    Public Sub J4_each_kind_of_base_file_gives_its_path_span_graph_and_antenna()
+    Public Sub Each_kind_of_base_file_gives_its_path_span_graph_and_antenna()
         Dim baseSpan = Span(sim.Start.AddMinutes(-2), sim.Start.AddMinutes(3))
         Dim flightSpan = Span(main.t_start, main.t_end)
         Dim several = {sim.Base(rinex2, "several"), sim.Base("SIMB.obs", "several"), sim.Base("SIMB0750.24n", "several")}
@@ -118,7 +118,7 @@ Public Class BaseStationTests
     End Sub
 
     <Fact>
-    Public Sub J5_base_coordinates_come_from_the_header_typed_values_or_settings()
+    Public Sub Base_coordinates_come_from_the_header_typed_values_or_settings()
         OpenBase(sim.Base("SIMB.obs"))
         Dim prompt = MyProject.Forms.BaseStationCoordinateSystemPrompt
         Using answer As New InDialog(prompt, Sub() prompt.no_btn.PerformClick())
@@ -201,7 +201,7 @@ Public Class BaseStationTests
     End Sub
 
     <Fact>
-    Public Sub J6_source_radios_and_OK_enable_processing_with_what_the_source_needs()
+    Public Sub Source_radios_and_OK_enable_processing_with_what_the_source_needs()
         OpenBase(sim.Base("SIMB.obs"))
         InBaseDialog(Sub() b.Ok_btn.PerformClick())
         Assert.False(main.process.Enabled)
@@ -258,7 +258,7 @@ Public Class BaseStationTests
     End Sub
 
     <Fact>
-    Public Sub J20_rinex_tools_write_the_converted_file_beside_the_input()
+    Public Sub Rinex_tools_write_the_converted_file_beside_the_input()
         Dim crx = sim.Base("SIMB0750.24d", "tools")
         Dim ubx = sim.Base("SIMB_UBX.UBX", "tools")
         Dim seen As New List(Of String)

@@ -1,7 +1,7 @@
 Imports System.Globalization
 Imports System.Text.RegularExpressions
 
-''' <summary>J11, J12, J13: coordinate systems, geoids, camera settings, and saving and loading settings.</summary>
+''' <summary>Coordinate systems, geoids, camera settings, and saving and loading settings.</summary>
 <Collection("UI")>
 Public Class CoordinateSystemTests
     Implements IDisposable
@@ -78,7 +78,7 @@ Public Class CoordinateSystemTests
     End Function
 
     <Fact>
-    Public Sub J13_base_coordinates_convert_in_the_chosen_system_and_heights_use_the_chosen_geoid()
+    Public Sub Base_coordinates_convert_in_the_chosen_system_and_heights_use_the_chosen_geoid()
         Choose(Sub(cs)
                    cs.projected_radio.Checked = True
                    FromTree(cs, "UTM_WGS1984", "WGS1984UTMZone56S")
@@ -139,7 +139,7 @@ Public Class CoordinateSystemTests
     End Sub
 
     <Fact>
-    Public Sub J11_saved_settings_load_back_the_projection_geoid_camera_and_base()
+    Public Sub Saved_settings_load_back_the_projection_geoid_camera_and_base()
         Choose(Sub(cs)
                    FromTree(cs, "Australia", "GDA2020 MGA Zone 56")
                    Geoid(cs, "Global Geoid Models", "EGM96")
@@ -183,7 +183,7 @@ Public Class CoordinateSystemTests
     End Sub
 
     <Fact>
-    Public Sub J12_camera_values_reach_processings_checks()
+    Public Sub Camera_values_reach_processings_checks()
         Dim cam = MyProject.Forms.Camera_form
         main.process.Enabled = True
         For Each c In {({"0", "Please specify the antenna to camera"}), ({"25", "should be eneterd in meters and not mm"})}

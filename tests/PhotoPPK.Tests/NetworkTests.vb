@@ -1,7 +1,7 @@
 Imports System.Reflection
 
 ''' <summary>
-''' The jobs that reach the network (J14, J15, J16..J19, J21) against the stand-ins that
+''' The jobs that reach the network against the stand-ins that
 ''' stubs/netsim.sh starts, and the rules they rest on.
 ''' </summary>
 <Collection("UI")>
@@ -25,7 +25,7 @@ Public Class NetworkTests
     End Sub
 
     <Fact>
-    Public Sub J21_the_update_page_offers_a_newer_version_and_nothing_when_current()
+    Public Sub The_update_page_offers_a_newer_version_and_nothing_when_current()
         Dim versions = Path.Combine(NetRoot, "dji", "versions.txt"), kept = File.ReadAllText(versions)
         Try
             File.WriteAllText(versions, "WellarelP_ppk(9.99).msi" & vbLf & "WellarelP_ppk(10.1).msi" & vbLf)
@@ -44,7 +44,7 @@ Public Class NetworkTests
     End Sub
 
     <Fact>
-    Public Sub J15_processing_a_flight_without_PPKRAW_bin_fetches_its_days_navigation_file_as_nav_nav()
+    Public Sub Processing_a_flight_without_PPKRAW_bin_fetches_its_days_navigation_file_as_nav_nav()
         Dim start = Simulate(work, "--events", "3")
         Dim flight = Path.Combine(work, "flight")
         Dim bin = Directory.GetFiles(flight, "*PPKRAW.bin")(0)
@@ -89,7 +89,7 @@ Public Class NetworkTests
     End Sub
 
     <Fact>
-    Public Sub J14_a_geoid_that_is_not_bundled_is_fetched_and_unpacked()
+    Public Sub A_geoid_that_is_not_bundled_is_fetched_and_unpacked()
         Dim served = Path.Combine(NetRoot, "geoids", "EGM2008"), hidden = served & ".away", inv = Globalization.CultureInfo.InvariantCulture
         If Directory.Exists(served) Then Directory.Move(served, hidden)
         ' A quarter-degree grid around 153 E 27.5 S in the program's layout, 40 m + 0.1 m a column + 0.01 m a row.
@@ -196,7 +196,7 @@ Public Class NetworkTests
     End Function
 
     <Fact>
-    Public Sub J16_NOAA_lists_the_nearest_stations_and_sets_the_chosen_ones_data_as_base()
+    Public Sub NOAA_lists_the_nearest_stations_and_sets_the_chosen_ones_data_as_base()
         Using closer As New DialogCloser()
             StartForm1(closer)
             Dim main = PastFlight(38.84, -104.81, 1850)
@@ -234,7 +234,7 @@ Public Class NetworkTests
     End Sub
 
     <Fact>
-    Public Sub J17_AllDayRTK_lists_sites_by_distance_and_sets_the_chosen_ones_data_as_base()
+    Public Sub AllDayRTK_lists_sites_by_distance_and_sets_the_chosen_ones_data_as_base()
         Using closer As New DialogCloser()
             StartForm1(closer)
             Dim main = PastFlight(-27.47, 153.03, 40)
@@ -290,7 +290,7 @@ Public Class NetworkTests
     End Function
 
     <Fact>
-    Public Sub J18_SmartNet_finds_the_nearest_station_and_sets_its_data_as_base()
+    Public Sub SmartNet_finds_the_nearest_station_and_sets_its_data_as_base()
         Using closer As New DialogCloser()
             StartForm1(closer)
             Dim main = PastFlight(-27.47, 153.03, 40)
@@ -345,7 +345,7 @@ Public Class NetworkTests
     End Function
 
     <Fact>
-    Public Sub J19_VRS_uploads_the_request_and_sets_the_result_as_base()
+    Public Sub VRS_uploads_the_request_and_sets_the_result_as_base()
         Using closer As New DialogCloser()
             StartForm1(closer)
             Dim main = PastFlight(35.68, 139.76, 30)

@@ -1,6 +1,6 @@
 Imports System.Globalization
 
-''' <summary>J9 and J10: the image folder read into the geotag dialog, and the photos geotagged.</summary>
+''' <summary>The image folder read into the geotag dialog, and the photos geotagged.</summary>
 <Collection("UI")>
 Public Class PhotoTests
     Implements IDisposable

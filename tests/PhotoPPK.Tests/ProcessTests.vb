@@ -1,6 +1,6 @@
 ''' <summary>
-''' J2, J3, J7, J8 and J22 through the main window, on a flight the simulator makes for each test,
-''' then the rules processing rests on.
+''' The drone log, the MRK file, processing, editing and the small handlers through the main window,
+''' on a flight the simulator makes for each test, then the rules processing rests on.
 ''' </summary>
 <Collection("UI")>
 Public Class ProcessTests
@@ -41,7 +41,7 @@ Public Class ProcessTests
         Using ans As New FileAnswer(main.OpenFileDialog1, mrk)
             main.open_mrk.PerformClick()
         End Using
-        ' Set by the coordinate system dialog (issue 6): WGS84 coordinates, ellipsoidal heights.
+        ' Set by the coordinate system dialog: WGS84 coordinates, ellipsoidal heights.
         Form1.Projection = "WGS"
         Form1.geoid_name = "Ellipsoid"
         Dim b = MyProject.Forms.Base_station_frm
@@ -94,7 +94,7 @@ Public Class ProcessTests
     End Function
 
     <Fact>
-    Public Sub J2_Import_drone_log_shows_the_log_and_mission_times_and_the_rover_position()
+    Public Sub Import_drone_log_shows_the_log_and_mission_times_and_the_rover_position()
         Flight("--start", "2026-03-04T02:00:00")
         Assert.Equal(obs, main.AircraftLog.Text)
         Assert.Equal(obs, main.ppklog_label.Text)
@@ -114,7 +114,7 @@ Public Class ProcessTests
     End Sub
 
     <Fact>
-    Public Sub J3_Import_MRK_counts_the_events_sorted_by_time_and_enables_the_base_step()
+    Public Sub Import_MRK_counts_the_events_sorted_by_time_and_enables_the_base_step()
         Flight()
         File.WriteAllLines(mrk, File.ReadAllLines(mrk).Reverse())
         Using ans As New FileAnswer(main.OpenFileDialog1, mrk)
@@ -128,7 +128,7 @@ Public Class ProcessTests
     End Sub
 
     <Fact>
-    Public Sub J7_Process_puts_each_event_at_its_camera_position_coloured_by_quality()
+    Public Sub Process_puts_each_event_at_its_camera_position_coloured_by_quality()
         Flight()
         ' Events out of order in the file keep their own offsets once sorted.
         File.WriteAllLines(mrk, File.ReadAllLines(mrk).Reverse())
@@ -150,7 +150,7 @@ Public Class ProcessTests
     End Sub
 
     <Fact>
-    Public Sub J8_A_row_click_flashes_its_point_Insert_adds_a_midpoint_and_Undo_restores()
+    Public Sub A_row_click_flashes_its_point_Insert_adds_a_midpoint_and_Undo_restores()
         Flight()
         MrkAndBase()
         ProcessGps()
@@ -194,7 +194,7 @@ Public Class ProcessTests
     End Sub
 
     <Fact>
-    Public Sub J22_Small_handlers_open_their_windows()
+    Public Sub Small_handlers_open_their_windows()
         Using start As New DialogCloser()
             main = StartForm1(start)
         End Using

@@ -1,4 +1,4 @@
-''' <summary>J1: the start in trial mode, and the trial rules that start-up rests on.</summary>
+''' <summary>The start in trial mode, and the trial rules that start-up rests on.</summary>
 <Collection("UI")>
 Public Class StartTests
     Implements IDisposable
