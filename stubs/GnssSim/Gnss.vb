@@ -75,8 +75,7 @@ Public Module Gnss
         Dim i = ep.I0 + ep.Cis * s2 + ep.Cic * c2 + ep.Idot * tk
         Dim o = ep.Omg0 + (ep.OmgD - OMGE) * tk - OMGE * ep.Toe
         Dim x = r * Cos(u), y = r * Sin(u)
-        Dim dt = tk
-        dts = ep.Af0 + ep.Af1 * dt + ep.Af2 * dt * dt - 2 * Sqrt(MU * a) * ep.E * Sin(ek) / C ^ 2
+        dts = ep.Af0 + ep.Af1 * tk + ep.Af2 * tk * tk - 2 * Sqrt(MU * a) * ep.E * Sin(ek) / C ^ 2
         Return {x * Cos(o) - y * Cos(i) * Sin(o), x * Sin(o) + y * Cos(i) * Cos(o), y * Sin(i)}
     End Function
 
