@@ -136,7 +136,7 @@ Public Module RawLogs
                         For Each s In sf
                             Dim w As New List(Of Byte) From {0, CByte(e.Prn), 0, 0, 10, 0, 2, 0}
                             For k = 0 To 9
-                                w.AddRange(BitConverter.GetBytes(CUInt(((CUInt(s(3 * k)) << 16) Or (CUInt(s(3 * k + 1)) << 8) Or s(3 * k + 2)) << 6)))
+                                w.AddRange(BitConverter.GetBytes(((CUInt(s(3 * k)) << 16) Or (CUInt(s(3 * k + 1)) << 8) Or s(3 * k + 2)) << 6))
                             Next
                             Dim m = Ubx(&H13, w.ToArray()) : f.Write(m, 0, m.Length)
                         Next
