@@ -90,7 +90,7 @@ Public Module Rinex
         Dim L As New List(Of String)
         L.Add(H(If(ver = 3, "     3.03           N: GNSS NAV DATA    G: GPS", "     2.11           N: GPS NAV DATA"), "RINEX VERSION / TYPE"))
         L.Add(H("GnssSim".PadRight(20) & "stubs", "PGM / RUN BY / DATE"))
-        L.Add(H(If(ver = 3, "    18", "    18"), "LEAP SECONDS"))
+        L.Add(H("    18", "LEAP SECONDS"))
         L.Add(H("", "END OF HEADER"))
         Dim ind = If(ver = 3, "    ", "   ")
         For Each e In ephs
