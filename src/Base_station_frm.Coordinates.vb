@@ -144,14 +144,14 @@ Partial Public Class Base_station_frm
                     Dim utm_z As String = Form1.get_utm_zone(ptCoordinates(1), ptCoordinates(0))
                     ' MGA zones are UTM on the GRS80 ellipsoid in the southern hemisphere, hence
                     ' "+south" and zero datum shifts.
-                    Dim utm_v As String = "+proj=utm +zone=" + utm_z.ToString + " +south +ellps=GRS80 +towgs84=0,0,0,0,0,0,0 +units=m +no_defs"
+                    Dim utm_v As String = "+proj=utm +zone=" + utm_z + " +south +ellps=GRS80 +towgs84=0,0,0,0,0,0,0 +units=m +no_defs"
                     Dim b_projec As Object = Form1.to_projected(utm_v, ptCoordinates, zcoord)
                     ' From here index 0 holds easting and index 1 northing.
                     base_cs_wgs(0) = (b_projec(0))
                     base_cs_wgs(1) = (b_projec(1))
                     base_cs_wgs(2) = (b_projec(2))
                     base_cs_wgs(2) = Math.Round(base_cs_wgs(2), 3, MidpointRounding.AwayFromZero)
-                    coords_label.Text = ("GDA2020 MGA Zone " + (utm_z.ToString))
+                    coords_label.Text = "GDA2020 MGA Zone " + utm_z
                     coord_label_base_station.Text = "(Coordinates are in " + coords_label.Text + ")"
                     CS_form.projected_radio.Checked = True
                     CS_form.selected_global_proiection.Text = (coords_label.Text)
@@ -288,11 +288,11 @@ Partial Public Class Base_station_frm
                     If gda20 = True Then
 
                         Dim utm_z As String = Form1.get_utm_zone(ptCoordinates(1), ptCoordinates(0))
-                        Dim utm_v As String = "+proj=utm +zone=" + utm_z.ToString + " +south +ellps=GRS80 +towgs84=0,0,0,0,0,0,0 +units=m +no_defs"
+                        Dim utm_v As String = "+proj=utm +zone=" + utm_z + " +south +ellps=GRS80 +towgs84=0,0,0,0,0,0,0 +units=m +no_defs"
                         Dim b_projec As Object = Form1.to_projected(utm_v, ptCoordinates, zcoord)
                         ptCoordinates(0) = (b_projec(0))
                         ptCoordinates(1) = (b_projec(1))
-                        coords_label.Text = ("GDA2020 MGA Zone " + (utm_z.ToString))
+                        coords_label.Text = "GDA2020 MGA Zone " + utm_z
                         coord_label_base_station.Text = "(Coordinates are in " + coords_label.Text + ")"
                         Form1.Custom_CS = True
                         Form1.Projection = "GDA2020"
