@@ -194,7 +194,6 @@ Partial Public Class Base_station_frm
 
 
         If rnx_hdr_projected.Checked = True Then
-            Dim Decimal_place(1) As Double
             enter_base_coords_chk.Checked = False
             load_st_box.Checked = False
 
@@ -351,7 +350,6 @@ Partial Public Class Base_station_frm
         End If
     End Sub
     Private Sub Label15_Click(sender As Object, e As EventArgs) Handles Label15.Click
-        Dim b_dec() As Double = {0, 0}
         Dim b_x, b_y, b_z As Double
         Double.TryParse(E_cs.Text, b_x)
         Double.TryParse(N_cs.Text, b_y)

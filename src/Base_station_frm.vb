@@ -580,7 +580,6 @@ Partial Public Class Base_station_frm
                     Dim dummy As Double
                     Dim tmp_hr As Integer
                     Dim vals As Object
-                    Dim yr = 0
                     Dim mo = 0
                     Dim dy = 0
                     Dim hr = 0
