@@ -313,10 +313,9 @@ Partial Public Class Base_station_frm
 
                     ' Despite the names, lat holds index 0 (longitude or easting) and goes to
                     ' E_cs, and lon holds latitude or northing.
-                    Dim info_array() As Double = {ptCoordinates(0), ptCoordinates(1), zcoord(0)}
-                    Dim lat As Double = info_array(0)
-                    Dim lon As Double = info_array(1)
-                    Dim alt As Double = info_array(2)
+                    Dim lat As Double = ptCoordinates(0)
+                    Dim lon As Double = ptCoordinates(1)
+                    Dim alt As Double = zcoord(0)
                     lat = Math.Round(lat, dec_place, MidpointRounding.AwayFromZero)
                     lon = Math.Round(lon, dec_place, MidpointRounding.AwayFromZero)
                     alt = Math.Round(alt, 3, MidpointRounding.AwayFromZero)
