@@ -311,19 +311,19 @@ Partial Public Class Base_station_frm
                         Form1.is_feet = False
                     End If
 
-                    ' Despite the names, lat holds index 0 (longitude or easting) and goes to
-                    ' E_cs, and lon holds latitude or northing.
-                    Dim lat As Double = ptCoordinates(0)
-                    Dim lon As Double = ptCoordinates(1)
+                    ' east holds index 0 (longitude or easting) and goes to E_cs, and north
+                    ' holds latitude or northing.
+                    Dim east As Double = ptCoordinates(0)
+                    Dim north As Double = ptCoordinates(1)
                     Dim alt As Double = zcoord(0)
-                    lat = Math.Round(lat, dec_place, MidpointRounding.AwayFromZero)
-                    lon = Math.Round(lon, dec_place, MidpointRounding.AwayFromZero)
+                    east = Math.Round(east, dec_place, MidpointRounding.AwayFromZero)
+                    north = Math.Round(north, dec_place, MidpointRounding.AwayFromZero)
                     alt = Math.Round(alt, 3, MidpointRounding.AwayFromZero)
                     ' Always shows the geographic values, even when the fields below hold MGA
                     ' coordinates.
                     calculated_cs.Text = "Long:" + base_cs_wgs(0).ToString + " Lat:" + base_cs_wgs(1).ToString + " H:" + alt.ToString
-                    E_cs.Text = lat.ToString
-                    N_cs.Text = lon.ToString
+                    E_cs.Text = east.ToString
+                    N_cs.Text = north.ToString
                     H_cs.Text = alt.ToString
                 Else
                     E_cs.Text = ""
