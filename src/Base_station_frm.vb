@@ -578,7 +578,7 @@ Partial Public Class Base_station_frm
                     Dim aa As String() = File.ReadAllLines(ufile)
 
                     Dim dummy As Double
-                    Dim tmp_hr As Integer
+                    Dim epoch_year As Integer
                     Dim vals As Object
                     Dim mo = 0
                     Dim dy = 0
@@ -619,22 +619,22 @@ Partial Public Class Base_station_frm
 
                         If aa(ii).Contains("END OF HEADER") Then
                             For i = ii To ii + 50
-                                tmp_hr = 30
+                                epoch_year = 30
 
                                 line = aa(i + 1)
                                 Do While InStr(line, "  ", CompareMethod.Binary) <> 0
                                     line = Replace(line, "  ", " ")
                                 Loop
                                 vals = line.Split(" ")
-                                If Integer.TryParse(vals(1), tmp_hr) Then
+                                If Integer.TryParse(vals(1), epoch_year) Then
                                     ' An epoch line is recognised by its first token being a year:
                                     ' 18–29 for RINEX 2 or 2018–2029 for RINEX 3. For example, "
                                     ' 21 3 15 10 20 30.0000000 0 12" gives vals(1)="21", which
                                     ' becomes 2021, and "> 2021 03 15 10 20 30.0000000 0 12" gives
                                     ' vals(1)="2021". Years outside these ranges never match, so
                                     ' start_time keeps its default.
-                                    If tmp_hr >= 18 And tmp_hr <= 29 Or tmp_hr >= 2018 And tmp_hr <= 2029 Then
-                                        If tmp_hr <= 29 Then tmp_hr = tmp_hr + 2000
+                                    If epoch_year >= 18 And epoch_year <= 29 Or epoch_year >= 2018 And epoch_year <= 2029 Then
+                                        If epoch_year <= 29 Then epoch_year = epoch_year + 2000
                                         If Form1.decimal_char <> "." Then
                                             vals(6) = vals(6).replace(".", Form1.decimal_char)
                                         End If
@@ -649,7 +649,7 @@ Partial Public Class Base_station_frm
                                         Double.TryParse(vals(6), dummy)
                                         sc = dummy
                                         If sc = 60 Then sc = 59
-                                        start_time = New DateTime(tmp_hr, mo, dy, hr, mi, sc, DateTimeKind.Utc)
+                                        start_time = New DateTime(epoch_year, mo, dy, hr, mi, sc, DateTimeKind.Utc)
                                         local_time = start_time.ToLocalTime()
                                         Exit For
                                     End If
@@ -679,9 +679,9 @@ Partial Public Class Base_station_frm
                         ' below.
                         If words.Count > 8 Then
 
-                            If Integer.TryParse(words(1), tmp_hr) Then
-                                If tmp_hr >= 18 And tmp_hr <= 29 Or tmp_hr >= 2018 And tmp_hr <= 2029 Then
-                                    If tmp_hr <= 29 Then tmp_hr = tmp_hr + 2000
+                            If Integer.TryParse(words(1), epoch_year) Then
+                                If epoch_year >= 18 And epoch_year <= 29 Or epoch_year >= 2018 And epoch_year <= 2029 Then
+                                    If epoch_year <= 29 Then epoch_year = epoch_year + 2000
                                     If Form1.decimal_char <> "." Then
                                         words(6) = words(6).replace(".", Form1.decimal_char)
                                     End If
@@ -696,7 +696,7 @@ Partial Public Class Base_station_frm
                                     Double.TryParse(words(6), dummy)
                                     sc = dummy
                                     If sc = 60 Then sc = 59
-                                    end_time = New DateTime(tmp_hr, mo, dy, hr, mi, sc, DateTimeKind.Utc)
+                                    end_time = New DateTime(epoch_year, mo, dy, hr, mi, sc, DateTimeKind.Utc)
                                     local_time2 = end_time.ToLocalTime()
                                     Form1.base_time_labl.Text = local_time.ToString("yyyy.M.d HH:mm") & " to " & local_time2.ToString("yyyy.M.d HH:mm")
                                     If Form1.t_start <= end_time Then
