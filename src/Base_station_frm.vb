@@ -84,7 +84,7 @@ Partial Public Class Base_station_frm
                     Dim vals As Object
 
                     Dim dummy As Double
-                    Dim aa = 0
+                    Dim lines_read = 0
                     Dim yr = 0
                     Dim mo = 0
                     Dim dy = 0
@@ -100,8 +100,8 @@ Partial Public Class Base_station_frm
                     ' OBS must appear within them, or the span label stays empty.
                     fs = My.Computer.FileSystem.OpenTextFileReader(ufile.Substring(0, ufile.Length - 4) & ".obs")
                     Do While fs.Peek() <> -1
-                        aa = aa + 1
-                        If aa > 30 Then Exit Do
+                        lines_read = lines_read + 1
+                        If lines_read > 30 Then Exit Do
 
                         line = fs.ReadLine
                         If line.Contains("TIME OF FIRST OBS") Then
@@ -242,7 +242,7 @@ Partial Public Class Base_station_frm
                     Dim vals As Object
 
                     Dim dummy As Double
-                    Dim aa = 0
+                    Dim lines_read = 0
                     Dim yr = 0
                     Dim mo = 0
                     Dim dy = 0
@@ -256,8 +256,8 @@ Partial Public Class Base_station_frm
 
                     fs = My.Computer.FileSystem.OpenTextFileReader(ufile.Substring(0, ufile.Length - 4) & ".obs")
                     Do While fs.Peek() <> -1
-                        aa = aa + 1
-                        If aa > 30 Then Exit Do
+                        lines_read = lines_read + 1
+                        If lines_read > 30 Then Exit Do
 
                         line = fs.ReadLine
                         If line.Contains("TIME OF FIRST OBS") Then
@@ -359,7 +359,7 @@ Partial Public Class Base_station_frm
                     Dim vals As Object
 
                     Dim dummy As Double
-                    Dim aa = 0
+                    Dim lines_read = 0
                     Dim yr = 0
                     Dim mo = 0
                     Dim dy = 0
@@ -373,8 +373,8 @@ Partial Public Class Base_station_frm
 
                     fs = My.Computer.FileSystem.OpenTextFileReader(ufile.Substring(0, ufile.Length - 4) & ".obs")
                     Do While fs.Peek() <> -1
-                        aa = aa + 1
-                        If aa > 30 Then Exit Do
+                        lines_read = lines_read + 1
+                        If lines_read > 30 Then Exit Do
 
                         line = fs.ReadLine
                         If line.Contains("TIME OF FIRST OBS") Then
@@ -575,7 +575,7 @@ Partial Public Class Base_station_frm
 
                     Dim words() As String = {""}
                     Dim line As Object = ""
-                    Dim aa As String() = File.ReadAllLines(ufile)
+                    Dim rinex_lines As String() = File.ReadAllLines(ufile)
 
                     Dim dummy As Double
                     Dim epoch_year As Integer
@@ -594,11 +594,11 @@ Partial Public Class Base_station_frm
                     ' file throws into the Catch, although ANT and DELTA values already read stay
                     ' applied.
                     For ii As Integer = 0 To 300
-                        If aa(ii).Contains("ANT # / TYPE") Then
-                            Do While InStr(aa(ii), "  ", CompareMethod.Binary) <> 0
-                                aa(ii) = Replace(aa(ii), "  ", " ")
+                        If rinex_lines(ii).Contains("ANT # / TYPE") Then
+                            Do While InStr(rinex_lines(ii), "  ", CompareMethod.Binary) <> 0
+                                rinex_lines(ii) = Replace(rinex_lines(ii), "  ", " ")
                             Loop
-                            vals = aa(ii).Split(" ")
+                            vals = rinex_lines(ii).Split(" ")
                             ' When only one token precedes the label, vals(2) is the first word of
                             ' the label itself. It is blanked so anttype becomes, for example,
                             ' "ABC,".
@@ -607,21 +607,21 @@ Partial Public Class Base_station_frm
                             Call find_apc()
                         End If
 
-                        If aa(ii).Contains("DELTA H/E/N") Then
-                            Do While InStr(aa(ii), "  ", CompareMethod.Binary) <> 0
-                                aa(ii) = Replace(aa(ii), "  ", " ")
+                        If rinex_lines(ii).Contains("DELTA H/E/N") Then
+                            Do While InStr(rinex_lines(ii), "  ", CompareMethod.Binary) <> 0
+                                rinex_lines(ii) = Replace(rinex_lines(ii), "  ", " ")
                             Loop
-                            vals = aa(ii).Split(" ")
+                            vals = rinex_lines(ii).Split(" ")
                             Antennah = Double.Parse(vals(1))
 
                             BaseHeight.Text = Antennah
                         End If
 
-                        If aa(ii).Contains("END OF HEADER") Then
+                        If rinex_lines(ii).Contains("END OF HEADER") Then
                             For i = ii To ii + 50
                                 epoch_year = 30
 
-                                line = aa(i + 1)
+                                line = rinex_lines(i + 1)
                                 Do While InStr(line, "  ", CompareMethod.Binary) <> 0
                                     line = Replace(line, "  ", " ")
                                 Loop
@@ -664,7 +664,7 @@ Partial Public Class Base_station_frm
                         ' Scans backwards from the last line, at most 200 lines, for the last
                         ' epoch. A file with fewer than 200 lines gives a negative index, which
                         ' throws into the Catch below.
-                        line = aa(aa.Count - ii)
+                        line = rinex_lines(rinex_lines.Count - ii)
                         Do While InStr(line, "  ", CompareMethod.Binary) <> 0
                             line = Replace(line, "  ", " ")
                         Loop
