@@ -468,11 +468,11 @@ Partial Public Class Base_station_frm
                 End Try
 
             ElseIf OpenFileDialog2.FileNames.Count > 1 Then
-                Dim fs As FileInfo
-                fs = New FileInfo(OpenFileDialog2.FileNames(0))
+                Dim first_file As FileInfo
+                first_file = New FileInfo(OpenFileDialog2.FileNames(0))
                 ' The base is passed as a folder wildcard, such as "C:\b\*", so every file in that
                 ' folder is included.
-                Form1.base_rinex = Chr(34) & fs.Directory.ToString & "\*" & Chr(34)
+                Form1.base_rinex = Chr(34) & first_file.Directory.ToString & "\*" & Chr(34)
                 Form1.base_rinex_files = OpenFileDialog2.FileNames
                 ' Swapping the last character checks for a navigation file, so base.21o becomes
                 ' base.21n.
@@ -485,7 +485,7 @@ Partial Public Class Base_station_frm
                     Form1.nav_rinex = ""
                     Form1.is_nav = False
                 End If
-                BaseLog.Text = fs.Directory.ToString & "\*"
+                BaseLog.Text = first_file.Directory.ToString & "\*"
                 Form1.base_btn.BackgroundImage = My.Resources.gbtn
                 Form1.base_time_labl.Text = ""
 
@@ -539,8 +539,8 @@ Partial Public Class Base_station_frm
                 ' four-digit year.
                 Dim yearsub = fourdigit(2) & fourdigit(3)
                 Dim navfileexists As Boolean = False
-                Dim uinav As String = Path.GetDirectoryName(ufile)
-                Dim di As New IO.DirectoryInfo(uinav)
+                Dim base_folder As String = Path.GetDirectoryName(ufile)
+                Dim di As New IO.DirectoryInfo(base_folder)
                 Dim search1 = "*." & yearsub
                 Dim smallbase_files As String()
                 Dim navback_Files() As IO.FileInfo
