@@ -37,11 +37,11 @@ Partial Public Class Base_station_frm
         pword = Leica.Program.stok
         Dim zulu_tz As String
         Dim station As String()
-        zulu_tz = Format(Form1.t_start, "yyyy-MM-dd HH:mm:ss").ToString
+        zulu_tz = Format(Form1.t_start, "yyyy-MM-dd HH:mm:ss")
         zulu_tz = zulu_tz & "Z"
         Dim stop_zulu As String = Format(Form1.t_end, "yyyy-MM-dd HH:mm:ss")
         zulu_tz = zulu_tz.Replace(" ", "T")
-        Dim ew_zulu = stop_zulu.ToString
+        Dim ew_zulu = stop_zulu
         Dim utmzne = " "
         ew_zulu = ew_zulu.Replace(" ", "T")
         Dim source(1) As Double
@@ -79,11 +79,11 @@ Partial Public Class Base_station_frm
                 source(0) = slon
                 point(0) = sheight
                 zns = Form1.get_utm_zone(slat, slon)
-                prjs = "+proj=utm +zone=" & zns.ToString & " +south +ellps=GRS80 +towgs84=0,0,0,0,0,0,0 +units=m +no_defs"
+                prjs = "+proj=utm +zone=" & zns & " +south +ellps=GRS80 +towgs84=0,0,0,0,0,0,0 +units=m +no_defs"
                 Dim res = Form1.to_projected(prjs, source, point)
                 source(0) = res(0)
                 source(1) = res(1)
-                zne = "+proj=utm +zone=" & zns.ToString & " +south +ellps=GRS80 +towgs84=-0.06155,0.01087,0.04019,-0.0394924,-0.0327221,-0.0328979,9.994e-3 +units=m +no_defs"
+                zne = "+proj=utm +zone=" & zns & " +south +ellps=GRS80 +towgs84=-0.06155,0.01087,0.04019,-0.0394924,-0.0327221,-0.0328979,9.994e-3 +units=m +no_defs"
                 res = Form1.to_geographic(zne, source, point)
                 source(0) = res(0)
                 source(1) = res(1)
