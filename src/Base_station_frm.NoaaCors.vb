@@ -12,7 +12,7 @@ Partial Public Class Base_station_frm
     Friend WithEvents Label16 As Label
 
     Private Sub getcors_btn_Click(sender As Object, e As EventArgs) Handles getcors_btn.Click
-        Dim s_string As String = Format(Form1.t_start, "yyyyMMdd HHmmss").ToString
+        Dim s_string As String = Format(Form1.t_start, "yyyyMMdd HHmmss")
         Dim e_string As String = Format(Form1.t_end, "yyyyMMdd HHmmss")
 
         Dim timenow As Date = DateTime.Now
@@ -65,8 +65,8 @@ Partial Public Class Base_station_frm
             Dim hour As String
             Dim pc_yr_in_days As String
 
-            year = CType(Form1.t_start.Year, Integer).ToString()
-            pc_yr_in_days = CType(Form1.t_start.DayOfYear, Integer).ToString()
+            year = Form1.t_start.Year.ToString()
+            pc_yr_in_days = Form1.t_start.DayOfYear.ToString()
             ' The day of year is padded to three digits, so 5 becomes "005" and 42 becomes "042".
             If pc_yr_in_days.Length = 1 Then pc_yr_in_days = "00" & pc_yr_in_days
             If pc_yr_in_days.Length = 2 Then pc_yr_in_days = "0" & pc_yr_in_days
