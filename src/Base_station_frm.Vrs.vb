@@ -17,7 +17,7 @@ Partial Public Class Base_station_frm
         Dim files() As String = {""}
         Dim home_dir As String = ""
         Dim p_lat, p_lon, elip_h As Double
-        Dim t_start As String = Format(Form1.t_start, "yyyyMMdd HHmmss").ToString
+        Dim t_start As String = Format(Form1.t_start, "yyyyMMdd HHmmss")
         Dim t_end As String = Format(Form1.t_end, "yyyyMMdd HHmmss")
         If _
         Date.Now.Subtract(Form1.t_end).TotalMinutes < 123 Then
@@ -26,7 +26,7 @@ Partial Public Class Base_station_frm
         End If
 
         t_start = t_start.Replace(" ", "")
-        Dim t_end_zone As String = t_end.ToString
+        Dim t_end_zone As String = t_end
         t_end_zone = t_end_zone.Replace(" ", "")
         Dim adj_ecef(1) As Double
         Dim stdev(0) As Double
