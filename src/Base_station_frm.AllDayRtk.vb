@@ -22,10 +22,10 @@ Partial Public Class Base_station_frm
 
     Private Sub get_alldayfile()
 
-        Dim t1Str = Format(Form1.t_start, "yyyyMMdd").ToString
+        Dim t1Str = Format(Form1.t_start, "yyyyMMdd")
 
         Dim t1hour As Integer = Form1.t_start.Hour
-        Dim t2Str = Format(Form1.t_end, "yyyyMMdd").ToString
+        Dim t2Str = Format(Form1.t_end, "yyyyMMdd")
         ' TimeSpan.Hours is only the hour part (0 to 23) of the flight length, so whole days are
         ' ignored; 0 maps to a 2 h window, 1 or 2 to 3 h, and more than 2 to 4 h. These checks
         ' must stay in this order, or a value set by one could be caught by the next. A window that
