@@ -116,10 +116,10 @@ Partial Public Class Base_station_frm
             Dim xposurlid As String = htp & "://" & Leica.Program.XposHostname & String.Format("/xpos/api/rinex/zulu/{0}?startTime=", idd) & zulu_tz & "&endTime=" & ew_zulu
             Dim aresult As New ArrayList
             Dim messd As Integer = MessageBox.Show("Nearest base station is " & ants & " and located at " & slo_str & " km range. Press Ok to receive the correction data.", "Info", MessageBoxButtons.OKCancel)
-            If messd = 2 Then
+            If messd = DialogResult.Cancel Then
                 Get_cors_btn.Enabled = True
                 Return -1
-            ElseIf messd = 1 Then
+            ElseIf messd = DialogResult.OK Then
                 Label1.Visible = True
                 Try
                     aresult = getfileid(xposurlid, uname, pword)
@@ -141,11 +141,11 @@ Partial Public Class Base_station_frm
                     End If
                     If My.Computer.FileSystem.FileExists(zipPath) Then
                         Dim messd1 As Integer = MessageBox.Show("Corrections already downloaded, would you like to receive them again?", "Info", MessageBoxButtons.OKCancel)
-                        If messd1 = 2 Then
+                        If messd1 = DialogResult.Cancel Then
                             Label1.Visible = False
                             Get_cors_btn.Enabled = True
                             Return -1
-                        ElseIf messd1 = 1 Then
+                        ElseIf messd1 = DialogResult.OK Then
                             Get_cors_btn.Enabled = False
                             Dim di As New IO.DirectoryInfo(Form1.cors_dir & "_CORS")
                             Dim aryFi As IO.FileInfo() = di.GetFiles("*.*")
