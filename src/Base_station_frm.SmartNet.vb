@@ -21,7 +21,7 @@ Partial Public Class Base_station_frm
         Dim zipPath = ""
         Dim uname As String
         Dim pword As String
-        Dim idd As Integer
+        Dim site_id As Integer
         Try
             Leica.Program.Main(args)
         Catch ex As WellarelException
@@ -47,7 +47,7 @@ Partial Public Class Base_station_frm
         Dim source(1) As Double
         Dim target(0) As Double
         Dim new_s(2) As Double
-        Dim ants As String = ""
+        Dim site_name As String = ""
         ew_zulu = ew_zulu + "Z"
         Dim lon As Double = Form1.rover_cords(0)
         Dim lat As Double = Form1.rover_cords(1)
@@ -66,11 +66,11 @@ Partial Public Class Base_station_frm
                 Get_cors_btn.Enabled = True
                 Return -1
             End If
-            Integer.TryParse(station(0), idd)
-            ants = station(1)
+            Integer.TryParse(station(0), site_id)
+            site_name = station(1)
             Double.TryParse(station(2), slon)
             Double.TryParse(station(3), slat)
-            Integer.TryParse(station(0), idd)
+            Integer.TryParse(station(0), site_id)
             Double.TryParse(station(4), sheight)
             If Country_lst.SelectedItem.ToString.Contains("Australia") Then
                 Dim zns, prjs, zne As String
@@ -112,29 +112,29 @@ Partial Public Class Base_station_frm
             slon = res2(0)
             slat = res2(1)
             Dim dist As Double = Math.Sqrt(((slon - lon) * (slon - lon)) + ((slat - lat) * (slat - lat))) / 1000.0
-            Dim slo_str As String = dist.ToString(".##")
-            Dim xposurlid As String = htp & "://" & Leica.Program.XposHostname & String.Format("/xpos/api/rinex/zulu/{0}?startTime=", idd) & zulu_tz & "&endTime=" & ew_zulu
-            Dim aresult As New ArrayList
-            Dim messd As Integer = MessageBox.Show("Nearest base station is " & ants & " and located at " & slo_str & " km range. Press Ok to receive the correction data.", "Info", MessageBoxButtons.OKCancel)
+            Dim dist_str As String = dist.ToString(".##")
+            Dim xposurlid As String = htp & "://" & Leica.Program.XposHostname & String.Format("/xpos/api/rinex/zulu/{0}?startTime=", site_id) & zulu_tz & "&endTime=" & ew_zulu
+            Dim file_ids As New ArrayList
+            Dim messd As Integer = MessageBox.Show("Nearest base station is " & site_name & " and located at " & dist_str & " km range. Press Ok to receive the correction data.", "Info", MessageBoxButtons.OKCancel)
             If messd = DialogResult.Cancel Then
                 Get_cors_btn.Enabled = True
                 Return -1
             ElseIf messd = DialogResult.OK Then
                 Label1.Visible = True
                 Try
-                    aresult = getfileid(xposurlid, uname, pword)
+                    file_ids = getfileid(xposurlid, uname, pword)
                 Catch ex As WellarelException
                     MessageBox.Show(String.Format("Sorry, SmartNet reported the following error when requesting the correction data: ""{0}""", ex.Message))
                 Catch ex As Exception
                     MessageBox.Show("Sorry, an error occurred when requesting the correction data. Please try again later.")
                 End Try
-                If aresult.Count = 0 Then
+                If file_ids.Count = 0 Then
                     Label1.Visible = False
                     Get_cors_btn.Enabled = True
                     Return -1
                 End If
-                For fls As Integer = 0 To aresult.Count - 1
-                    Dim xposurlfl As String = htp & "://" & Leica.Program.XposHostname & String.Format("/xpos/api/downloads/rinex/zulu/{0}", aresult(fls))
+                For fls As Integer = 0 To file_ids.Count - 1
+                    Dim xposurlfl As String = htp & "://" & Leica.Program.XposHostname & String.Format("/xpos/api/downloads/rinex/zulu/{0}", file_ids(fls))
                     zipPath = Form1.cors_dir & "_CORS\" & fls.ToString() & ".zip"
                     If Not My.Computer.FileSystem.DirectoryExists(Form1.cors_dir & "_CORS") Then
                         Directory.CreateDirectory(Form1.cors_dir & "_CORS")
