@@ -23,11 +23,11 @@ Partial Public Class Base_station_frm
             Exit Sub
         End If
         Dim selecteds As Integer = CorsGridView.Rows.GetRowCount(DataGridViewElementStates.Selected)
-        Dim j, row_count, record As Integer
+        Dim j, row_index, record As Integer
         Dim base_station_name, h_lat, v_lon, v_height, baseurl As String
         Dim lat, lon, height As Double
         Dim coords_are() As Object
-        Dim pnt_rtk As String = "0"
+        Dim st_hour_letter As String = "0"
         base_station_name = "0"
         baseurl = "https://geodesy.noaa.gov/corsdata/rinex"
         ' Exactly one row must be selected, because its columns 0–3 supply the station name,
@@ -51,11 +51,11 @@ Partial Public Class Base_station_frm
             Dim gpsdate = date1.AddDays(Form1.gps_week * 7)
             Dim gpstimedate = gpsdate.AddSeconds(Form1.gps_time)
 
-            row_count = CorsGridView.SelectedRows(0).Index
-            base_station_name = CorsGridView.Item(0, row_count).Value
-            lat = CorsGridView.Item(1, row_count).Value
-            lon = CorsGridView.Item(2, row_count).Value
-            height = CorsGridView.Item(3, row_count).Value
+            row_index = CorsGridView.SelectedRows(0).Index
+            base_station_name = CorsGridView.Item(0, row_index).Value
+            lat = CorsGridView.Item(1, row_index).Value
+            lon = CorsGridView.Item(2, row_index).Value
+            height = CorsGridView.Item(3, row_index).Value
             Dim hr1 As Boolean = False
             Dim hr2 As Boolean = False
             Dim hr_1, hr_2 As String
@@ -74,7 +74,7 @@ Partial Public Class Base_station_frm
             Dim st_hour As Integer = Form1.t_start.Hour
             Dim ed_hour As Integer = Form1.t_end.Hour
             Dim flnm2 As String
-            pnt_rtk = findhour(st_hour)
+            st_hour_letter = findhour(st_hour)
             ' Only spans of 0, 1 or 2 hours set the flags. A longer span, or a negative one when
             ' the flight crosses midnight, leaves both flags False.
             If ed_hour - st_hour = 0 Then hr1 = False : hr2 = False
@@ -84,7 +84,7 @@ Partial Public Class Base_station_frm
             Dim yr_2digit, flnm_zero, flnm_1, flnm_2, flnm_gz1, flnm_gz2 As String
             ' "2021" gives "21".
             yr_2digit = year.Chars(2) & year.Chars(3)
-            flnm_zero = base_station_name & pc_yr_in_days & pnt_rtk & "." & yr_2digit & "o.gz"
+            flnm_zero = base_station_name & pc_yr_in_days & st_hour_letter & "." & yr_2digit & "o.gz"
             ' Daily observation file name, for example "abcd0420.21o.gz" for station abcd on day
             ' 42 of 2021.
             flnm_1 = base_station_name & pc_yr_in_days & "0." & yr_2digit & "o.gz"
@@ -107,7 +107,7 @@ Partial Public Class Base_station_frm
             Dim cors_msgb = Form1.cors_dir & "_CORS_US" & "\"
 
             ' The broadcast navigation files sit in the day folder, not under a station folder.
-            Dim tgr_url As String = "https://geodesy.noaa.gov/corsdata/rinex/" & year & "/" & pc_yr_in_days & "/"
+            Dim nav_url As String = "https://geodesy.noaa.gov/corsdata/rinex/" & year & "/" & pc_yr_in_days & "/"
             Dim nav1, nav2 As String
             nav1 = "brdc" & pc_yr_in_days & "0." & yr_2digit & "n.gz"
             nav2 = "brdc" & pc_yr_in_days & "0." & yr_2digit & "g.gz"
@@ -119,7 +119,7 @@ Partial Public Class Base_station_frm
             ' file named by flnm_zero was used instead. It is -1 after every attempt has failed.
             download = download_https(baseurl, flnm_1, flnm_zero)
             If download = 0 Or download = 1 Then
-                If get_nav_files(tgr_url, nav1, nav2) = 0 Then
+                If get_nav_files(nav_url, nav1, nav2) = 0 Then
                     Try
                         ' Extra hourly files are fetched only when the daily file was not used,
                         ' since a daily file already covers the whole day.
