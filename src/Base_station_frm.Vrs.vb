@@ -109,8 +109,8 @@ Partial Public Class Base_station_frm
 
             End Try
             Dim str As String
-            Dim dir_london As New System.IO.DirectoryInfo(Form1.cors_dir)
-            str = dir_london.Name
+            Dim cors_folder As New System.IO.DirectoryInfo(Form1.cors_dir)
+            str = cors_folder.Name
             Try
                 found = jftp.getFileList("*.*")
                 For Each wild In found
