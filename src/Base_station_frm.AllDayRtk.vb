@@ -41,15 +41,15 @@ Partial Public Class Base_station_frm
         ' The window starts at the top of the start hour. For example, a 90-minute flight starting
         ' at 10:40 gives Hours = 1, so the window is 10:00:00 to 13:00:00.
         Dim datetime2 = Format(New Date(Form1.t_start.Year, Form1.t_start.Month, Form1.t_start.Day, Form1.t_start.Hour, 0, 0, DateTimeKind.Utc).AddHours(hrDiff), "yyyy-MM-dd HH:mm:ss")
-        Dim selectedrow As Integer = Allday_gridview.Rows.GetRowCount(DataGridViewElementStates.Selected)
+        Dim selected_count As Integer = Allday_gridview.Rows.GetRowCount(DataGridViewElementStates.Selected)
         ' Exactly one station row must be selected; the row's columns are read by position below.
-        If selectedrow <> 1 Then
+        If selected_count <> 1 Then
             MessageBox.Show("Please select one record to download.")
             Exit Sub
         End If
 
 
-        If selectedrow = 1 Then
+        If selected_count = 1 Then
             Label1.Visible = True
             ' The pause and DoEvents let Label1 paint before the download blocks the UI thread.
             System.Threading.Thread.Sleep(100)
@@ -114,11 +114,11 @@ Partial Public Class Base_station_frm
                 End If
                 For Each Info In fleInfo
 
-                    Dim mmm As String = "bin\crx2rnx.exe " & Chr(34) & Info.FullName & Chr(34)
+                    Dim crx As String = "bin\crx2rnx.exe " & Chr(34) & Info.FullName & Chr(34)
 
                     ' Window style 0 hides the console, and True waits for each conversion to
                     ' finish before the next one starts.
-                    CreateObject("Wscript.shell").Run(mmm, 0, True)
+                    CreateObject("Wscript.shell").Run(crx, 0, True)
                 Next
 
                 fleInfo = dirInfo.GetFiles("*.*")
