@@ -242,12 +242,12 @@ Partial Public Class Base_station_frm
                 Next
             End If
 
-            Dim ght As New Double
-            Dim ghlat As New Double
-            Dim ghlng As New Double
+            Dim dist_km As New Double
+            Dim rover_lat_rad As New Double
+            Dim rover_lng_rad As New Double
             ' rover_cords(1) is used as latitude and rover_cords(0) as longitude.
-            ghlat = (Form1.rover_cords(1) * 3.1415) / 180
-            ghlng = (Form1.rover_cords(0) * 3.1415) / 180
+            rover_lat_rad = (Form1.rover_cords(1) * 3.1415) / 180
+            rover_lng_rad = (Form1.rover_cords(0) * 3.1415) / 180
 
             Dim statdis As New System.Data.DataTable
             statdis.Columns.Add("C1", GetType(String))
@@ -259,35 +259,35 @@ Partial Public Class Base_station_frm
                 Allday_gridview.Rows.Clear()
             End If
             For n = 0 To stationslist.Count - 1
-                Dim gtdbl As New Double
+                Dim st_lat As New Double
                 Try
-                    gtdbl = Double.Parse(stationslist(n)(1))
+                    st_lat = Double.Parse(stationslist(n)(1))
                 Catch ex As Exception
                     ' A latitude that does not parse stops the loop, so the stations after it are
                     ' not listed.
                     Exit For
                 End Try
 
-                Dim gtdblrad As New Double
-                gtdblrad = (gtdbl * 3.1415) / 180
-                Dim gtdblrad2 As New Double
-                Dim gtdbl2 As New Double
-                gtdbl2 = Double.Parse(stationslist(n)(2))
-                gtdblrad2 = (gtdbl2 * 3.1415) / 180
+                Dim st_lat_rad As New Double
+                st_lat_rad = (st_lat * 3.1415) / 180
+                Dim st_lng_rad As New Double
+                Dim st_lng As New Double
+                st_lng = Double.Parse(stationslist(n)(2))
+                st_lng_rad = (st_lng * 3.1415) / 180
 
                 ' Great-circle distance by the spherical law of cosines, with a mean Earth radius
                 ' of 6371000 m, divided by 1000 to give km. For example, two points one degree of
                 ' latitude apart on the same meridian come out at about 111.19 km.
-                ght = 6371000 * Math.Acos(Math.Sin(gtdblrad) * Math.Sin(ghlat) + Math.Cos(gtdblrad) * Math.Cos(ghlat) * Math.Cos(gtdblrad2 - ghlng)) / 1000
+                dist_km = 6371000 * Math.Acos(Math.Sin(st_lat_rad) * Math.Sin(rover_lat_rad) + Math.Cos(st_lat_rad) * Math.Cos(rover_lat_rad) * Math.Cos(st_lng_rad - rover_lng_rad)) / 1000
 
 
-                ght = Math.Round(ght, 2, MidpointRounding.AwayFromZero)
+                dist_km = Math.Round(dist_km, 2, MidpointRounding.AwayFromZero)
                 Dim c1 As String = stationslist(n)(0)
                 Dim c2 As String = stationslist(n)(1)
                 Dim c3 As String = stationslist(n)(2)
                 Dim c4 As String = stationslist(n)(3)
 
-                statdis.Rows.Add(c1, c2, c3, c4, ght)
+                statdis.Rows.Add(c1, c2, c3, c4, dist_km)
 
 
             Next
