@@ -201,7 +201,7 @@ Partial Public Class Base_station_frm
     ''' <summary>
     ''' Accepts a server certificate only when there are no SSL policy errors.
     ''' </summary>
-    Function AcceptAllCertifications(ByVal sender As Object, ByVal certification As X509Certificate, ByVal chain As X509Chain, ByVal sslPolicyErrors As SslPolicyErrors) As Boolean
+    Function AcceptValidCertificates(ByVal sender As Object, ByVal certification As X509Certificate, ByVal chain As X509Chain, ByVal sslPolicyErrors As SslPolicyErrors) As Boolean
         Return sslPolicyErrors = System.Net.Security.SslPolicyErrors.None
     End Function
 
@@ -223,7 +223,7 @@ Partial Public Class Base_station_frm
         ' These ServicePointManager settings are process-wide and apply to every later request,
         ' not just this one.
         System.Net.ServicePointManager.SecurityProtocol = SecurityProtocolType.Tls12
-        System.Net.ServicePointManager.ServerCertificateValidationCallback = AddressOf AcceptAllCertifications
+        System.Net.ServicePointManager.ServerCertificateValidationCallback = AddressOf AcceptValidCertificates
 
         Dim stationslist As New ArrayList
         Try
@@ -335,7 +335,7 @@ Partial Public Class Base_station_frm
         request.AddJsonBody(New With {.type = type, .version = "v2.11", .start_time = startTime, .end_time = endTime, .sites = New String() {site}})
 
         System.Net.ServicePointManager.SecurityProtocol = SecurityProtocolType.Tls12
-        System.Net.ServicePointManager.ServerCertificateValidationCallback = AddressOf AcceptAllCertifications
+        System.Net.ServicePointManager.ServerCertificateValidationCallback = AddressOf AcceptValidCertificates
 
         Dim response = client.Execute(request)
 
