@@ -261,9 +261,9 @@ Partial Public Class Base_station_frm
                     readStream.Close()
                     response.Close()
                     Dim Jss As New System.Web.Script.Serialization.JavaScriptSerializer
-                    Dim dic As Object = Jss.Deserialize(Of Dictionary(Of String, Object()))(myjson)("files")
-                    For i2 As Integer = 0 To dic.length - 1
-                        Dim f_id As Object = dic(i2)("fileId")
+                    Dim files As Object = Jss.Deserialize(Of Dictionary(Of String, Object()))(myjson)("files")
+                    For i2 As Integer = 0 To files.length - 1
+                        Dim f_id As Object = files(i2)("fileId")
                         results.Add(f_id)
                     Next i2
                 End Using
