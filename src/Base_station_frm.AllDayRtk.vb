@@ -232,12 +232,12 @@ Partial Public Class Base_station_frm
 
             If response.StatusCode = HttpStatusCode.OK Then
                 Dim json_serializer As JavaScriptSerializer = New JavaScriptSerializer()
-                Dim json_module1 = json_serializer.Deserialize(Of Object())(temp)
+                Dim sites = json_serializer.Deserialize(Of Object())(temp)
 
-                For i = 0 To json_module1.length - 1
+                For i = 0 To sites.length - 1
                     ' Every site object needs id, lat, lng and height. A missing key throws, and
                     ' the caller then sees -1.
-                    Dim station_info As String() = {json_module1(i)("id").ToString, json_module1(i)("lat").ToString, json_module1(i)("lng").ToString, json_module1(i)("height").ToString}
+                    Dim station_info As String() = {sites(i)("id").ToString, sites(i)("lat").ToString, sites(i)("lng").ToString, sites(i)("height").ToString}
                     stationslist.Add(station_info)
                 Next
             End If
