@@ -605,11 +605,11 @@ Partial Public Class Form1
             Dim line As Object
             ' An empty mark file throws here and ends the method through the outer handler.
             line = lines_(0).split(ControlChars.Tab)
-            Dim datetext As String
+            Dim raw_file As String
             Dim gpssec, gpsweek As Double
             Dim createDate As DateTime
 
-            datetext = ""
+            raw_file = ""
             For l As Integer = 0 To lines_.Count - 1
 
                 line = lines_(l).split(ControlChars.Tab)
@@ -634,10 +634,10 @@ Partial Public Class Form1
                         Dim list As String() = aryFi.Select(Function(f) (f.FullName)).ToArray()
                         For Each fl As String In list
                             If fl.ToUpper().Contains("PPKRAW") Then
-                                datetext = fl
+                                raw_file = fl
                                 ' Both stamps read createDate as UTC.
-                                IO.File.SetCreationTimeUtc(datetext, createDate)
-                                IO.File.SetLastWriteTimeUtc(datetext, createDate)
+                                IO.File.SetCreationTimeUtc(raw_file, createDate)
+                                IO.File.SetLastWriteTimeUtc(raw_file, createDate)
 
                                 ' Only the first PPKRAW file gets the time stamps.
                                 Exit For
@@ -679,13 +679,13 @@ Partial Public Class Form1
                     ' Keeps the form responsive while the loop runs.
                     Application.DoEvents()
                     'always use nav.nav as long as it is on the date it should be.
-                    If datetext <> "" And downloadNav = False Then
+                    If raw_file <> "" And downloadNav = False Then
 
                         ' Runs convbin hidden (window style 0) and waits for it to finish. It
                         ' converts RTCM3 to RINEX 3.03 with Doppler, SNR, ionosphere,
                         ' time-correction and leap-second output, so only one mark row is ever
                         ' converted.
-                        CreateObject("Wscript.shell").Run("""" + Application.StartupPath + "\bin\convbin.exe"" -r rtcm3 -v 3.03 -od -os -oi -ot -ol """ + datetext + """ -n " + nav + " -o """ + folder_path + "\obs_rtcm.obs""", 0, True)
+                        CreateObject("Wscript.shell").Run("""" + Application.StartupPath + "\bin\convbin.exe"" -r rtcm3 -v 3.03 -od -os -oi -ot -ol """ + raw_file + """ -n " + nav + " -o """ + folder_path + "\obs_rtcm.obs""", 0, True)
                         Return
 
                     Else
