@@ -605,11 +605,10 @@ Partial Public Class Form1
             Dim line As Object
             ' An empty mark file throws here and ends the method through the outer handler.
             line = lines_(0).split(ControlChars.Tab)
-            Dim raw_file As String
+            Dim raw_file As String = ""
             Dim gpssec, gpsweek As Double
             Dim createDate As DateTime
 
-            raw_file = ""
             For l As Integer = 0 To lines_.Count - 1
 
                 line = lines_(l).split(ControlChars.Tab)
