@@ -667,13 +667,13 @@ Partial Public Class Form1
                         dayofyear = "0" + dayofyear
                     End If
 
-                    Dim doe2 As String = t_end.DayOfYear.ToString
+                    Dim end_dayofyear As String = t_end.DayOfYear.ToString
 
-                    If doe2.Length = 1 Then
-                        doe2 = "00" + doe2
+                    If end_dayofyear.Length = 1 Then
+                        end_dayofyear = "00" + end_dayofyear
                     End If
-                    If doe2.Length = 2 Then
-                        doe2 = "0" + doe2
+                    If end_dayofyear.Length = 2 Then
+                        end_dayofyear = "0" + end_dayofyear
                     End If
                     ' Keeps the form responsive while the loop runs.
                     Application.DoEvents()
@@ -692,9 +692,9 @@ Partial Public Class Form1
                         If Not My.Computer.FileSystem.FileExists(folder_path + "\nav.nav") Then
                             ' the nav file can be from the next day, so the end day is downloaded as well when it differs
 
-                            If doe2 <> dayofyear Then
+                            If end_dayofyear <> dayofyear Then
                                 'download the data using the t_start which contains the accurate start time of the photogrammetry mission including seconds.
-                                downloadEphemeris(t_start.Year, doe2, "nav1")
+                                downloadEphemeris(t_start.Year, end_dayofyear, "nav1")
 
                             End If
                             ' Only the first mark row is used: a failed download is not retried
