@@ -595,10 +595,10 @@ Partial Public Class Form1
             ' holds only data rows.
             Using reader As New StreamReader(mrk_file, System.Text.Encoding.Default)
                 Do While reader.Peek <> -1
-                    Dim mm As String = reader.ReadLine
-                    mm = Trim(mm)
-                    If mm <> "" Then
-                        lines_.Add(mm)
+                    Dim mark_line As String = reader.ReadLine
+                    mark_line = Trim(mark_line)
+                    If mark_line <> "" Then
+                        lines_.Add(mark_line)
                     End If
                 Loop
             End Using
