@@ -576,7 +576,7 @@ Partial Public Class Form1
         Try
             ' temporary fix for the TD1 issue
             If file.ToLower().Contains(".obs") Then
-                Dim namewithext As String = IO.Path.GetFileNameWithoutExtension(file)
+                Dim name_without_ext As String = IO.Path.GetFileNameWithoutExtension(file)
                 Dim txt As String() = IO.File.ReadAllLines(file)
                 'TD1 fix, RTCV version 2 is TD1, convbin assumes it is TD2
                 For i As Integer = 0 To Math.Min(50, txt.Length - 1)
