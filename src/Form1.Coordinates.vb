@@ -489,17 +489,17 @@ Partial Public Class Form1
             Else
                 ' The input here is geographic, so the geoid is sampled at the input n and e, not
                 ' at the projected output.
-                Dim ghw As Object = interpolate_geoid(n, e)
+                Dim undulation As Object = interpolate_geoid(n, e)
                 Dim geo As GeoidInfo = Geoids.FindGeoid(geoid_name)
-                is_nodata = geo.NoDataValue.HasValue AndAlso ghw = geo.NoDataValue
+                is_nodata = geo.NoDataValue.HasValue AndAlso undulation = geo.NoDataValue
                 ' A no-data geoid value is passed through as the height and is left out of feet
                 ' conversion, so callers can still recognise it.
                 If is_nodata Then
-                    geoid_height = ghw
+                    geoid_height = undulation
                 Else
                     ' Subtracting the undulation turns ellipsoidal height into orthometric height.
                     ' For example, 97.3 - 47.3 = 50.0.
-                    geoid_height = h - ghw
+                    geoid_height = h - undulation
                 End If
             End If
             If is_feet AndAlso Not is_nodata Then
