@@ -142,7 +142,7 @@ Partial Public Class Form1
         ' Get Min Distance from mm1, the point in the same scaled units
         Dim mm(1) As Double
         Dim dmin = 0.0
-        Dim minDistance As Integer = 0
+        Dim minIndex As Integer = 0
         For p = 0 To hts.Count - 1
             mm(0) = hts(p).split("d")(0)
             mm(1) = hts(p).split("d")(1) * 111196
@@ -154,10 +154,10 @@ Partial Public Class Form1
             ' 0 and index 0.
             If dmin > dist Then
                 dmin = dist
-                minDistance = p
+                minIndex = p
             End If
         Next
-        Return New MinDistanceResult() With {.MinDistance = dmin, .HtsIndex = minDistance}
+        Return New MinDistanceResult() With {.MinDistance = dmin, .HtsIndex = minIndex}
     End Function
 
     Private Function IsUnknownValue(geoidInfo As GeoidInfo, value As String) As Boolean
