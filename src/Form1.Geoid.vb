@@ -107,13 +107,13 @@ Partial Public Class Form1
         End If
         Dim minDist(3) As Double
         Dim minHts(3) As Decimal
-        For fff = 0 To 2
+        For i = 0 To 2
             Dim it = ComputeMinDistance(partialLines, pt2)
-            minDist(fff) = it.MinDistance
-            minHts(fff) = partialLines(it.HtsIndex).split("d")(2)
+            minDist(i) = it.MinDistance
+            minHts(i) = partialLines(it.HtsIndex).split("d")(2)
             ' A point closer than 300 is returned as it is, with no interpolation.
             If it.MinDistance < 300 Then
-                Return minHts(fff)
+                Return minHts(i)
             Else
                 partialLines.RemoveAt(it.HtsIndex)
             End If
