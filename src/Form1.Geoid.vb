@@ -454,8 +454,7 @@ Partial Public Class Form1
             Dim ar As New ArrayList
             Using sr As New StreamReader(mrk, System.Text.Encoding.Default)
                 While sr.Peek() <> -1
-                    Dim line As String
-                    line = sr.ReadLine()
+                    Dim line As String = sr.ReadLine()
                     line = Trim(line)
                     If line <> "" Then
                         ar.Add(line)
