@@ -464,20 +464,20 @@ Partial Public Class Form1
 
             Dim gpst As Double
             Dim weeks As Double
-            Dim b
+            Dim fields
             Dim theDate As DateTime
             ' An empty marker file makes ar(0) throw, and the outer Catch returns False.
-            b = ar(0).split(ControlChars.Tab)
+            fields = ar(0).split(ControlChars.Tab)
             For m = 0 To ar.Count - 1
-                b = ar(m).split(ControlChars.Tab)
+                fields = ar(m).split(ControlChars.Tab)
                 ' Only the first line with more than three tab-separated fields is used. If no
                 ' line has that many, nothing is converted and True is still returned.
-                If b.Length > 3 Then
+                If fields.Length > 3 Then
                     Try
-                        Double.TryParse(b(1), gpst)
-                        b(2) = b(2).Replace("[", "")
-                        b(2) = b(2).Replace("]", "")
-                        Double.TryParse(b(2), weeks)
+                        Double.TryParse(fields(1), gpst)
+                        fields(2) = fields(2).Replace("[", "")
+                        fields(2) = fields(2).Replace("]", "")
+                        Double.TryParse(fields(2), weeks)
                         ' The time is the GPS week origin plus weeks * 7 days, plus the seconds
                         ' field less 30. Week 2 with 3630 s lands 14 days and 3600 s after the
                         ' origin.
