@@ -382,15 +382,15 @@ Partial Public Class Form1
                     While InStr(lines, "  ") <> 0
                         lines = Replace(lines, "  ", " ")
                     End While
-                    Dim aa = lines.Split(" ")
+                    Dim fields = lines.Split(" ")
 
 
                     If decimal_char <> "." Then
-                        aa(5) = aa(5).Replace(".", decimal_char)
+                        fields(5) = fields(5).Replace(".", decimal_char)
                     End If
 
                     Dim res As Double
-                    Double.TryParse(aa(5), res)
+                    Double.TryParse(fields(5), res)
                     geoid_value = res
                     geoid_0 = res
                 End If
