@@ -166,8 +166,8 @@ Partial Public Class Form1
             If maker = "" Then
                 maker = "DJI"
             End If
-            If maker <> Nothing And (maker.ToString.ToLower = "dji" Or maker.ToString.ToLower = "autel robotics") Then
-                Dim camera_maker As String = maker.ToString.ToLower
+            If maker <> Nothing And (maker.ToLower = "dji" Or maker.ToLower = "autel robotics") Then
+                Dim camera_maker As String = maker.ToLower
                 jpg_no = geotg_form.DataGridView2.RowCount
                 dj = 1
                 orignal_rows.Clear()
