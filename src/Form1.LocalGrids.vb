@@ -547,9 +547,8 @@ Partial Public Class Form1
         NewPoint = to_ecef(lon, lat, 0)
         EllipsoidH = Math.Sqrt((NewPoint(0) * NewPoint(0)) + (NewPoint(1) * NewPoint(1)) + (NewPoint(2) * NewPoint(2)))
         EllipsoidH = Math.Sqrt((x * x) + (y * y) + (z * z)) - EllipsoidH
-        Const OUT_PI As Double = Math.PI
-        result.Add(lon * 180 / (OUT_PI))
-        result.Add(lat * 180 / (OUT_PI))
+        result.Add(lon * 180 / Math.PI)
+        result.Add(lat * 180 / Math.PI)
         result.Add(EllipsoidH)
         Return result
     End Function
