@@ -375,8 +375,7 @@ Partial Public Class Form1
 
     Public Function to_geographic(ByVal prj As String, ByVal xy As Double(), ByVal z As Double())
         Dim result(2) As Double
-        Dim wgs As ProjectionInfo
-        wgs = KnownCoordinateSystems.Geographic.World.WGS1984
+        Dim wgs As ProjectionInfo = KnownCoordinateSystems.Geographic.World.WGS1984
         If prj = "" Then
             If projections.ToString.Contains("AGD_1984") = True Then
                 ' ReprojectPoints overwrites xy and z in place, so the caller's arrays hold WGS84
