@@ -294,7 +294,7 @@ Partial Public Class Form1
         Dim pt As String = Application.StartupPath & "\geoids"
         Dim geoid_value = 0.0
 
-        Dim lines As String
+        Dim csv_line As String
         Dim lngMinString, latMinString As String
         Dim rerun = False
 
@@ -375,14 +375,14 @@ Partial Public Class Form1
             If Not JProcess.HasExited Then JProcess.Kill()
             Dim lines2 = File.ReadAllLines(pt & "\o.csv")
             For m = 0 To lines2.Length - 1
-                lines = lines2(m)
-                If lines <> "" Then
+                csv_line = lines2(m)
+                If csv_line <> "" Then
                     ' Runs of spaces are collapsed so that Split(" ") gives fixed field positions.
                     ' The sixth field is taken as the value, and the last non-empty line wins.
-                    While InStr(lines, "  ") <> 0
-                        lines = Replace(lines, "  ", " ")
+                    While InStr(csv_line, "  ") <> 0
+                        csv_line = Replace(csv_line, "  ", " ")
                     End While
-                    Dim fields = lines.Split(" ")
+                    Dim fields = csv_line.Split(" ")
 
 
                     If decimal_char <> "." Then
