@@ -290,7 +290,7 @@ Partial Public Class Form1
     End Function
     Private WithEvents JProcess As Process
     Public Function japan_geoid(dat As String, lt As Double, lg As Double, z As Double, type As String)
-        Dim ff As String = My.Application.Info.DirectoryPath & "\geoids\" & dat & ".asc"
+        Dim asc_file As String = My.Application.Info.DirectoryPath & "\geoids\" & dat & ".asc"
         Dim pt As String = Application.StartupPath & "\geoids"
         Dim geoid_value = 0.0
 
