@@ -138,18 +138,18 @@ Partial Public Class Form1
         Return numericString.Length - 1 - numericString.IndexOf(Application.CurrentCulture.NumberFormat.NumberDecimalSeparator)
     End Function
 
-    Private Function ComputeMinDistance(hts As ArrayList, mm1 As Double()) As MinDistanceResult
-        ' Get Min Distance from mm1, the point in the same scaled units
-        Dim mm(1) As Double
+    Private Function ComputeMinDistance(hts As ArrayList, target As Double()) As MinDistanceResult
+        ' Get Min Distance from target, the point in the same scaled units
+        Dim candidate(1) As Double
         Dim dmin = 0.0
         Dim minIndex As Integer = 0
         For p = 0 To hts.Count - 1
-            mm(0) = hts(p).split("d")(0)
-            mm(1) = hts(p).split("d")(1) * 111196
-            If mm(0) > 180 Then mm(0) = mm(0) - 360
-            mm(0) *= 111196
-            Dim dist As Double = Dist_NoSquare(mm, mm1)
-            If p = 0 Then dmin = Dist_NoSquare(mm, mm1)
+            candidate(0) = hts(p).split("d")(0)
+            candidate(1) = hts(p).split("d")(1) * 111196
+            If candidate(0) > 180 Then candidate(0) = candidate(0) - 360
+            candidate(0) *= 111196
+            Dim dist As Double = Dist_NoSquare(candidate, target)
+            If p = 0 Then dmin = Dist_NoSquare(candidate, target)
             ' The strict comparison keeps the first entry on ties. An empty list returns distance
             ' 0 and index 0.
             If dmin > dist Then
