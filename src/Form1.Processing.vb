@@ -493,37 +493,37 @@ Partial Public Class Form1
         ' CS to geo
         If Not Custom_CS Then
             If Base_station_frm.DMS.Checked Then
-                Dim sx As Double
-                Dim sy As Double
-                Double.TryParse(Base_station_frm.TextBox2.Text, sx)
-                Double.TryParse(Base_station_frm.TextBox3.Text, sy)
-                Dim ssx As Double
-                Dim ssy As Double
-                Double.TryParse(Base_station_frm.TextBox4.Text, ssx)
-                Double.TryParse(Base_station_frm.TextBox5.Text, ssy)
+                Dim lat_min As Double
+                Dim lat_sec As Double
+                Double.TryParse(Base_station_frm.TextBox2.Text, lat_min)
+                Double.TryParse(Base_station_frm.TextBox3.Text, lat_sec)
+                Dim lon_sec As Double
+                Dim lon_min As Double
+                Double.TryParse(Base_station_frm.TextBox4.Text, lon_sec)
+                Double.TryParse(Base_station_frm.TextBox5.Text, lon_min)
 
-                Dim lg As Double
-                Double.TryParse(Base_station_frm.TextBox6.Text, lg)
+                Dim lon_deg As Double
+                Double.TryParse(Base_station_frm.TextBox6.Text, lon_deg)
 
-                Dim lt As Double
-                Double.TryParse(Base_station_frm.TextBox1.Text, lt)
+                Dim lat_deg As Double
+                Double.TryParse(Base_station_frm.TextBox1.Text, lat_deg)
 
                 ' Degrees are combined with minutes and seconds, e.g. 30 min and 36 s gives 0.5 +
                 ' 0.01 = 0.51. The sign of the degrees decides whether the fraction is added or
                 ' subtracted, as typed, so 0 degrees is east or north and -0 west or south. For
                 ' longitude, TextBox5 is used as minutes and TextBox4 as seconds.
-                lat = sx / 60 + sy / 3600
+                lat = lat_min / 60 + lat_sec / 3600
 
-                lon = ssy / 60 + ssx / 3600
+                lon = lon_min / 60 + lon_sec / 3600
                 If Not Base_station_frm.TextBox1.Text.Trim.StartsWith("-") Then
-                    lat = lt + lat
+                    lat = lat_deg + lat
                 Else
-                    lat = lt - lat
+                    lat = lat_deg - lat
                 End If
                 If Not Base_station_frm.TextBox6.Text.Trim.StartsWith("-") Then
-                    lon = lg + lon
+                    lon = lon_deg + lon
                 Else
-                    lon = lg - lon
+                    lon = lon_deg - lon
                 End If
 
             End If
