@@ -67,7 +67,6 @@ Partial Public Class Form1
                 Application.DoEvents()
             End While
 
-            Dim ss = WebBrowser1.Document
             For Each link As WebEngine.HtmlElement In WebBrowser1.Document.Links
                 Linkslist.Add(link.GetAttribute("href"))
             Next
@@ -602,8 +601,7 @@ Partial Public Class Form1
                 f = DataGridView1.SelectedRows.Item(0).Index
             End If
 
-            Dim def As Color
-            def = Chart1.Series(0).Points(f).MarkerColor
+            Dim def As Color = Chart1.Series(0).Points(f).MarkerColor
             For i As Integer = 0 To 5
                 Chart1.Series(0).Points(f).MarkerColor = Color.Blue
                 Chart1.Update()
