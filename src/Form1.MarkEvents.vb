@@ -50,8 +50,7 @@ Partial Public Class Form1
                     End If
                 End While
             End Using
-            Dim flag2 As Boolean
-            flag2 = True
+            Dim firstline_flag As Boolean = True
 
             ' Only the first line supplies the reference lat and long, from fields 6 and 7. With
             ' seven or fewer fields both become 0. An empty file throws here, and the outer Catch
@@ -92,9 +91,9 @@ Partial Public Class Form1
                     Double.TryParse(myString(2), week)
                     gps_week = week
                     ' week0 keeps the week of the first line with more than three fields.
-                    If flag2 = True Then
+                    If firstline_flag = True Then
                         week0 = week
-                        flag2 = False
+                        firstline_flag = False
                     End If
                     ' 604800 s is one week. Week 2000 at 3600 s becomes 1209603600 s since the GPS
                     ' epoch.
