@@ -41,9 +41,9 @@ Partial Public Class Form1
             Event_mrk = New ArrayList
             Event_mrk = New ArrayList
             Event_lost = New ArrayList
-            Using Filesave11 As New StreamReader(mrk, System.Text.Encoding.Default)
-                While Filesave11.Peek() <> -1
-                    strings = Filesave11.ReadLine
+            Using reader As New StreamReader(mrk, System.Text.Encoding.Default)
+                While reader.Peek() <> -1
+                    strings = reader.ReadLine
                     strings = Trim(strings)
                     If strings <> "" Then
                         Event_mrk.Add(strings)
@@ -168,9 +168,9 @@ Partial Public Class Form1
         Dim Event_obj_filered_combined As ArrayList
         Event_obj_filered_combined = New ArrayList
 
-        Using Filesave1 As New StreamReader(Application.StartupPath + "\events2.txt", System.Text.Encoding.Default)
-            While Filesave1.Peek() <> -1
-                strings = Filesave1.ReadLine
+        Using reader As New StreamReader(Application.StartupPath + "\events2.txt", System.Text.Encoding.Default)
+            While reader.Peek() <> -1
+                strings = reader.ReadLine
                 strings = strings.Replace(vbCrLf, "")  'trim
                 If strings <> "" Then
                     Event_obj.Add(strings)
