@@ -39,7 +39,6 @@ Partial Public Class Form1
         Try
 
             Event_mrk = New ArrayList
-            Event_mrk = New ArrayList
             Event_lost = New ArrayList
             Using reader As New StreamReader(mrk, System.Text.Encoding.Default)
                 While reader.Peek() <> -1
