@@ -303,14 +303,14 @@ Partial Public Class Form1
         geotg_form.SortGridView.DataSource = Nothing
         For Each fr As Object In orderedfiles
             Dim fullpath As String = folder + "\" + fr.Name : ExifToolIO.Cmd("-T -ExifIFD:DateTimeOriginal", True) : Dim time As String = ExifToolIO.Execute(fullpath, 0)
-            Dim ts As String : Dim a As String : Dim b As String
+            Dim roll_tag As String : Dim pitch_tag As String : Dim yaw_tag As String
             ' Autel photos store attitude under Roll/Pitch/Yaw XMP tags, others under
-            ' Flight*Degree tags. This local ts hides the ts field inside the loop. The values are
+            ' Flight*Degree tags. The values are
             ' read with a dot as decimal separator; a missing tag gives 0.
-            If make = "autel robotics" Then ts = "Roll" : a = "Pitch" : b = "Yaw" Else ts = "FlightRollDegree" : a = "FlightPitchDegree" : b = "FlightYawDegree"
-            ExifToolIO.Cmd("-s -s -s -xmp:" + ts, True) : Dim froll0 As String = ExifToolIO.Execute(fullpath, 0) : Double.TryParse(froll0.Replace(vbCrLf, ""), NumberStyles.Float, CultureInfo.InvariantCulture, froll)
-            ExifToolIO.Cmd("-s -s -s -xmp:" + a, True) : Dim fpitch0 As String = ExifToolIO.Execute(fullpath, 0) : Double.TryParse(fpitch0.Replace(vbCrLf, ""), NumberStyles.Float, CultureInfo.InvariantCulture, fpitch)
-            ExifToolIO.Cmd("-s -s -s -xmp:" + b, True) : Dim fyaw0 As String = ExifToolIO.Execute(fullpath, 0) : Double.TryParse(fyaw0.Replace(vbCrLf, ""), NumberStyles.Float, CultureInfo.InvariantCulture, fyaw)
+            If make = "autel robotics" Then roll_tag = "Roll" : pitch_tag = "Pitch" : yaw_tag = "Yaw" Else roll_tag = "FlightRollDegree" : pitch_tag = "FlightPitchDegree" : yaw_tag = "FlightYawDegree"
+            ExifToolIO.Cmd("-s -s -s -xmp:" + roll_tag, True) : Dim froll0 As String = ExifToolIO.Execute(fullpath, 0) : Double.TryParse(froll0.Replace(vbCrLf, ""), NumberStyles.Float, CultureInfo.InvariantCulture, froll)
+            ExifToolIO.Cmd("-s -s -s -xmp:" + pitch_tag, True) : Dim fpitch0 As String = ExifToolIO.Execute(fullpath, 0) : Double.TryParse(fpitch0.Replace(vbCrLf, ""), NumberStyles.Float, CultureInfo.InvariantCulture, fpitch)
+            ExifToolIO.Cmd("-s -s -s -xmp:" + yaw_tag, True) : Dim fyaw0 As String = ExifToolIO.Execute(fullpath, 0) : Double.TryParse(fyaw0.Replace(vbCrLf, ""), NumberStyles.Float, CultureInfo.InvariantCulture, fyaw)
             Dim ts0 As Double = (CDate(Format(DateTime.ParseExact(time.Replace(vbCrLf, ""), "yyyy:M:d HH:mm:ss", DateTimeFormatInfo.InvariantInfo), "yyyy.MM.dd HH:mm:ss")) - o_epoch).TotalSeconds : dt.Rows.Add(New Object() {fr.Name, ts0, fyaw, fpitch, froll}) : ProgressBar1.Value += 1 : count += 1
         Next
         geotg_form.SortGridView.DataSource = dt
