@@ -259,12 +259,12 @@ Partial Public Class Form1
                 Do Until InStr(ln, "  ") = False
                     ln = Replace(ln, "  ", " ")
                 Loop
-                Dim xyz As String() = ln.Split(" ")
+                Dim fields As String() = ln.Split(" ")
                 If decimal_char <> "." Then
-                    xyz(4) = xyz(4).Replace(".", decimal_char)
+                    fields(4) = fields(4).Replace(".", decimal_char)
                 End If
                 Dim zstd0 As Double
-                Double.TryParse(xyz(4), zstd0)
+                Double.TryParse(fields(4), zstd0)
                 ' Keeps the largest value found in the fifth column over all epochs.
                 If zstd < zstd0 Then zstd = zstd0
             End If
