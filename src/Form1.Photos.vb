@@ -26,7 +26,7 @@ Partial Public Class Form1
         Dim pos As New ArrayList
         ' N is the prime vertical radius of curvature, built from the semi-major axis and the
         ' squared eccentricity ee2.
-        Dim a_ell As Integer = 6378137 : Dim b_ell As Double = 0.081819190842622 : Dim e2 As Long = (Math.Pow(a_ell, 2)) : Dim ee2 As Double = Math.Pow(b_ell, 2) : Dim N As Double = a_ell / (Math.Sqrt(1 - ee2 * Math.Pow(Math.Sin(lat), 2)))
+        Dim a_ell As Integer = 6378137 : Dim ecc As Double = 0.081819190842622 : Dim e2 As Long = (Math.Pow(a_ell, 2)) : Dim ee2 As Double = Math.Pow(ecc, 2) : Dim N As Double = a_ell / (Math.Sqrt(1 - ee2 * Math.Pow(Math.Sin(lat), 2)))
         Dim X_temp As Double = (N + alt) * Math.Cos(lat) * Math.Cos(lon) : Dim Y_temp As Double = (N + alt) * Math.Cos(lat) * Math.Sin(lon) : Dim Z_temp As Double = ((1 - ee2) * N + alt) * Math.Sin(lat)
         pos.Add(X_temp) : pos.Add(Y_temp) : pos.Add(Z_temp)
         Return pos
