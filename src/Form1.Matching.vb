@@ -12,9 +12,9 @@ Partial Public Class Form1
 
             Dim t1x As Double = geotg_form.DataGridView2.Rows(0).Cells(1).Value
             Dim t2x As Double = geotg_form.DataGridView2.Rows(1).Cells(1).Value
-            Dim tmx As Double = geotg_form.DataGridView2.Rows(2).Cells(1).Value
+            Dim t3x As Double = geotg_form.DataGridView2.Rows(2).Cells(1).Value
             Dim df1 As Double = t2x - t1x
-            Dim df2 As Double = tmx - t2x
+            Dim df2 As Double = t3x - t2x
 
 
             Dim dt1 As Double
@@ -47,9 +47,9 @@ Partial Public Class Form1
         Try
             Dim t1x As Double = geotg_form.DataGridView2.Rows(0).Cells(1).Value
             Dim t2x As Double = geotg_form.DataGridView2.Rows(1).Cells(1).Value
-            Dim tmx As Double = geotg_form.DataGridView2.Rows(2).Cells(1).Value
+            Dim t3x As Double = geotg_form.DataGridView2.Rows(2).Cells(1).Value
             Dim df1 As Double = t2x - t1x
-            Dim df2 As Double = tmx - t2x
+            Dim df2 As Double = t3x - t2x
 
 
             Dim dt1 As Double
@@ -79,7 +79,7 @@ Partial Public Class Form1
         ' There is no Try here, so fewer than four image times throws to the caller.
         Dim t1x As Double = geotg_form.DataGridView2.Rows(0).Cells(1).Value
         Dim t2x As Double = geotg_form.DataGridView2.Rows(1).Cells(1).Value
-        Dim tmx As Double = geotg_form.DataGridView2.Rows(2).Cells(1).Value
+        Dim t3x As Double = geotg_form.DataGridView2.Rows(2).Cells(1).Value
         Dim dx As Double = t2x - t1x
         Dim dt As Double
         For i = 0 To 2
