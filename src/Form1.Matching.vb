@@ -107,7 +107,7 @@ Partial Public Class Form1
         Dim camnoevents As Integer = 0
         Dim fitted As Integer = 0
         Dim ts_n As New ArrayList
-        Dim dd As Double
+        Dim expected_time As Double
         Dim itarray As New ArrayList
         Dim img_diff, ev_diff As New ArrayList
         Dim ts_nn As New ArrayList
@@ -139,8 +139,8 @@ Partial Public Class Form1
         ' gives 10.5, so an event at 95.0 is expected at 105.5.
         Dim t0d As Double = ts(0) - geotg_form.DataGridView2.Rows(0).Cells(1).Value
         For k = 0 To geotg_form.DataGridView2.Rows.Count - 1
-            dd = geotg_form.DataGridView2.Rows(k).Cells(1).Value + t0d
-            ts_n.Add(dd)
+            expected_time = geotg_form.DataGridView2.Rows(k).Cells(1).Value + t0d
+            ts_n.Add(expected_time)
         Next
         If ts.Count - ts_n.Count > 40 Then
             MessageBox.Show("Please check the camera exposure settings and disable Automatic Exposure Control. Calculated coordinates may not be accurate!", "Warning!")
