@@ -222,13 +222,13 @@ Partial Public Class Form1
                                 dt = ts(c + 1 + event_count) - ts(c + ts_countup)
                                 Dim spd = dist_p12 / dt
                                 dt = img_dist_n / spd
-                                Dim ts_n_2_c = ts_nn((ts_nn.Count - 1)) + dt
-                                ts_nn.Add(ts_n_2_c)
+                                Dim synthetic_time = ts_nn((ts_nn.Count - 1)) + dt
+                                ts_nn.Add(synthetic_time)
 
                                 fitted = fitted - 1
                                 ' Inserting into ts keeps later image indices aligned with the
                                 ' events; inter records which indices were synthesized.
-                                ts.Insert(c + 1 + event_count, ts_n_2_c)
+                                ts.Insert(c + 1 + event_count, synthetic_time)
                                 inter.Add(c + 1 + event_count)
                                 ' The synthesized image is the last matched one for the next event.
                                 ts_countup = event_count
