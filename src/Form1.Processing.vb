@@ -248,7 +248,7 @@ Partial Public Class Form1
         End If
         status.Text = ""
         Dim nav As String = ""
-        Dim base As String = ""
+        Dim solver_args As String = ""
 
         VerityCloud.geotagged = False
         Me.count = 0
@@ -547,13 +547,13 @@ Partial Public Class Form1
 
         ' Arguments: -k config file, -o output file, optional time window, rover .obs followed by
         ' navigation files, base RINEX, then -l with base latitude, longitude and height.
-        base = "-k " & con & " -o PPK_Out.pos" & add_t & nav & " " & base_rinex & " -l " & lat_s & " " & lon_s & " " & alt_s
+        solver_args = "-k " & con & " -o PPK_Out.pos" & add_t & nav & " " & base_rinex & " -l " & lat_s & " " & lon_s & " " & alt_s
 
         If Base_station_frm.single_radio.Checked Then
             ' Single-point mode for rnx2rtkp: -p 0 positioning mode, -f 2 frequencies, -m 15
             ' elevation mask in degrees. The ".*" pattern passes every file sharing the log's base
             ' name.
-            base = "-p 0 -f 2 -m 15 -o PPK_Out.pos " & """" & AircraftLog.Text.Substring(0, AircraftLog.Text.Length - 4) & ".obs"" """ & AircraftLog.Text.Substring(0, AircraftLog.Text.Length - 4) & ".*"""
+            solver_args = "-p 0 -f 2 -m 15 -o PPK_Out.pos " & """" & AircraftLog.Text.Substring(0, AircraftLog.Text.Length - 4) & ".obs"" """ & AircraftLog.Text.Substring(0, AircraftLog.Text.Length - 4) & ".*"""
         End If
 
         'Enable process button
@@ -573,7 +573,7 @@ Partial Public Class Form1
         Try
             status_lbl.Text = "Processing..."
             process.BackgroundImage = My.Resources.gbtn
-            runcmd((Application.StartupPath() & "\bin\rnx2rtkp.exe"), base)
+            runcmd((Application.StartupPath() & "\bin\rnx2rtkp.exe"), solver_args)
 
         Catch ex As Exception
             ' Any exception from starting the solver is shown as a file-access problem.
