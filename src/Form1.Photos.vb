@@ -289,10 +289,10 @@ Partial Public Class Form1
         End If
         Dim first_img As String = folder + "\" + orderedfiles(start).Name
         ' Seconds since 1980-01-06 plus leap_sec, divided by 604800 seconds per week, give a
-        ' fractional week; e.g. 1,000,018 s is week 1, second 395218. first_meter is that
+        ' fractional week; e.g. 1,000,018 s is week 1, second 395218. clock_offset is that
         ' second-of-week minus ts(start), the clock offset for the reference photo. Assigning to
         ' Integer rounds hr to the nearest hour, so mnt can be negative.
-        ExifToolIO.Cmd("-T -ExifIFD:DateTimeOriginal", True) : Dim first_time As Double = CInt(CInt((CDate(Format(DateTime.ParseExact(ExifToolIO.Execute(first_img, 0).Replace(vbCrLf, ""), "yyyy:M:d HH:mm:ss", DateTimeFormatInfo.InvariantInfo), "yyyy/MM/dd HH:mm:ss")) - epoch).TotalSeconds) + leap_sec) / 604800 : Dim ppkw As Integer = Int(first_time) : Dim first_meter As Double = ((first_time - ppkw) * 604800 - ts(start)) : Dim hr As Integer = first_meter / 3600 : Dim mnt As Double = (first_meter / 3600 - hr) : mnt = Math.Round(mnt * 60, 1) : Dim smnt As Double = mnt
+        ExifToolIO.Cmd("-T -ExifIFD:DateTimeOriginal", True) : Dim first_time As Double = CInt(CInt((CDate(Format(DateTime.ParseExact(ExifToolIO.Execute(first_img, 0).Replace(vbCrLf, ""), "yyyy:M:d HH:mm:ss", DateTimeFormatInfo.InvariantInfo), "yyyy/MM/dd HH:mm:ss")) - epoch).TotalSeconds) + leap_sec) / 604800 : Dim ppkw As Integer = Int(first_time) : Dim clock_offset As Double = ((first_time - ppkw) * 604800 - ts(start)) : Dim hr As Integer = clock_offset / 3600 : Dim mnt As Double = (clock_offset / 3600 - hr) : mnt = Math.Round(mnt * 60, 1) : Dim smnt As Double = mnt
         ' Snaps the leftover minutes to 0 or 30; anything under 19 counts as a whole-hour offset.
         If mnt < 19 Then mnt = 0 Else mnt = 30
         Dim g As Double = Math.Abs(mnt - smnt) : Dim today As Date = Date.Now() : Dim utc_offset As TimeSpan = TimeZone.CurrentTimeZone.GetUtcOffset(today)
