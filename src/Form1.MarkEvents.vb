@@ -329,10 +329,10 @@ Partial Public Class Form1
         row2index = DataGridView1.SelectedRows(1).Index
 
         If row1index > row2index Then
-            Dim row3index As Integer
-            row3index = row1index
+            Dim swap_index As Integer
+            swap_index = row1index
             row1index = row2index
-            row2index = row3index
+            row2index = swap_index
         End If
 
         Dim row1_lat, row2_lat, row1_long, row2_long, row1_hmsl, row2_hmsl, newhmsl, new_lat, new_long As Double
