@@ -132,18 +132,18 @@ Partial Public Class Form1
         fn5 = ""
         fn6 = ""
         Try
-            CType(Chart2.ChartAreas(0), ChartArea).AxisX.LineWidth = 0
-            CType(Chart2.ChartAreas(0), ChartArea).AxisY.LineWidth = 0
-            CType(Chart2.ChartAreas(0), ChartArea).AxisX.LabelStyle.Enabled = False
-            CType(Chart2.ChartAreas(0), ChartArea).AxisY.LabelStyle.Enabled = False
-            CType(Chart2.ChartAreas(0), ChartArea).AxisX.MajorGrid.Enabled = False
-            CType(Chart2.ChartAreas(0), ChartArea).AxisY.MajorGrid.Enabled = False
-            CType(Chart2.ChartAreas(0), ChartArea).AxisX.MinorGrid.Enabled = False
-            CType(Chart2.ChartAreas(0), ChartArea).AxisY.MinorGrid.Enabled = False
-            CType(Chart2.ChartAreas(0), ChartArea).AxisX.MajorTickMark.Enabled = False
-            CType(Chart2.ChartAreas(0), ChartArea).AxisY.MajorTickMark.Enabled = False
-            CType(Chart2.Series(0), DataVisualization.Charting.Series).BorderWidth = 6
-            CType(Chart2.Series(1), DataVisualization.Charting.Series).BorderWidth = 6
+            Chart2.ChartAreas(0).AxisX.LineWidth = 0
+            Chart2.ChartAreas(0).AxisY.LineWidth = 0
+            Chart2.ChartAreas(0).AxisX.LabelStyle.Enabled = False
+            Chart2.ChartAreas(0).AxisY.LabelStyle.Enabled = False
+            Chart2.ChartAreas(0).AxisX.MajorGrid.Enabled = False
+            Chart2.ChartAreas(0).AxisY.MajorGrid.Enabled = False
+            Chart2.ChartAreas(0).AxisX.MinorGrid.Enabled = False
+            Chart2.ChartAreas(0).AxisY.MinorGrid.Enabled = False
+            Chart2.ChartAreas(0).AxisX.MajorTickMark.Enabled = False
+            Chart2.ChartAreas(0).AxisY.MajorTickMark.Enabled = False
+            Chart2.Series(0).BorderWidth = 6
+            Chart2.Series(1).BorderWidth = 6
             Try
                 ' Seconds are counted from the reference instant used as the GPS time origin,
                 ' using local clock time. Only the differences between entries matter to the check
@@ -262,37 +262,37 @@ Partial Public Class Form1
 
             ' Drag selection on both cursors, combined with zoomable scale views, lets the user
             ' zoom into a region of the plot.
-            CType(Chart1.ChartAreas(0), ChartArea).CursorX.IsUserSelectionEnabled = True
-            CType(Chart1.ChartAreas(0), ChartArea).CursorY.IsUserSelectionEnabled = True
+            Chart1.ChartAreas(0).CursorX.IsUserSelectionEnabled = True
+            Chart1.ChartAreas(0).CursorY.IsUserSelectionEnabled = True
 
-            CType(Chart1.ChartAreas(0), ChartArea).AxisX.ScaleView.Zoomable = True
-            CType(Chart1.ChartAreas(0), ChartArea).AxisY.ScaleView.Zoomable = True
+            Chart1.ChartAreas(0).AxisX.ScaleView.Zoomable = True
+            Chart1.ChartAreas(0).AxisY.ScaleView.Zoomable = True
 
-            CType(Chart1.ChartAreas(0), ChartArea).CursorX.AutoScroll = True
-            CType(Chart1.ChartAreas(0), ChartArea).CursorY.AutoScroll = True
-
-
-            CType(Chart1.ChartAreas(0), ChartArea).AxisX.LineWidth = 0
+            Chart1.ChartAreas(0).CursorX.AutoScroll = True
+            Chart1.ChartAreas(0).CursorY.AutoScroll = True
 
 
-            CType(Chart1.ChartAreas(0), ChartArea).AxisY.LineWidth = 0
-            CType(Chart1.ChartAreas(0), ChartArea).AxisX.LabelStyle.Enabled = False
-            CType(Chart1.ChartAreas(0), ChartArea).AxisY.LabelStyle.Enabled = False
-            CType(Chart1.ChartAreas(0), ChartArea).AxisX.MajorGrid.Enabled = False
-            CType(Chart1.ChartAreas(0), ChartArea).AxisY.MajorGrid.Enabled = False
-            CType(Chart1.ChartAreas(0), ChartArea).AxisX.MinorGrid.Enabled = True
-            CType(Chart1.ChartAreas(0), ChartArea).AxisY.MinorGrid.Enabled = True
-            CType(Chart1.ChartAreas(0), ChartArea).AxisX.MajorTickMark.Enabled = False
-            CType(Chart1.ChartAreas(0), ChartArea).AxisY.MajorTickMark.Enabled = False
-            CType(Chart1.ChartAreas(0), ChartArea).AxisX.MinorGrid.LineDashStyle = System.Windows.Forms.DataVisualization.Charting.ChartDashStyle.Dot
-            CType(Chart1.ChartAreas(0), ChartArea).AxisY.MinorGrid.LineDashStyle = System.Windows.Forms.DataVisualization.Charting.ChartDashStyle.Dot
-            CType(Chart1.ChartAreas(0), ChartArea).AxisX.MinorGrid.LineColor = Color.LightGray
-            CType(Chart1.ChartAreas(0), ChartArea).AxisY.MinorGrid.LineColor = Color.LightGray
-            CType(Chart1.Series(0), DataVisualization.Charting.Series).MarkerColor = Color.Red
-            CType(Chart1.Series(0), DataVisualization.Charting.Series).MarkerStyle = System.Windows.Forms.DataVisualization.Charting.MarkerStyle.Circle
+            Chart1.ChartAreas(0).AxisX.LineWidth = 0
+
+
+            Chart1.ChartAreas(0).AxisY.LineWidth = 0
+            Chart1.ChartAreas(0).AxisX.LabelStyle.Enabled = False
+            Chart1.ChartAreas(0).AxisY.LabelStyle.Enabled = False
+            Chart1.ChartAreas(0).AxisX.MajorGrid.Enabled = False
+            Chart1.ChartAreas(0).AxisY.MajorGrid.Enabled = False
+            Chart1.ChartAreas(0).AxisX.MinorGrid.Enabled = True
+            Chart1.ChartAreas(0).AxisY.MinorGrid.Enabled = True
+            Chart1.ChartAreas(0).AxisX.MajorTickMark.Enabled = False
+            Chart1.ChartAreas(0).AxisY.MajorTickMark.Enabled = False
+            Chart1.ChartAreas(0).AxisX.MinorGrid.LineDashStyle = System.Windows.Forms.DataVisualization.Charting.ChartDashStyle.Dot
+            Chart1.ChartAreas(0).AxisY.MinorGrid.LineDashStyle = System.Windows.Forms.DataVisualization.Charting.ChartDashStyle.Dot
+            Chart1.ChartAreas(0).AxisX.MinorGrid.LineColor = Color.LightGray
+            Chart1.ChartAreas(0).AxisY.MinorGrid.LineColor = Color.LightGray
+            Chart1.Series(0).MarkerColor = Color.Red
+            Chart1.Series(0).MarkerStyle = System.Windows.Forms.DataVisualization.Charting.MarkerStyle.Circle
             ' This is the last assignment to the X minor grid colour, so Gray is the one that
             ' takes effect.
-            CType(Chart1.ChartAreas(0), ChartArea).AxisX.MinorGrid.LineColor = Color.Gray
+            Chart1.ChartAreas(0).AxisX.MinorGrid.LineColor = Color.Gray
 
             If My.Computer.FileSystem.FileExists("events.txt") Then
                 Kill("events.txt")
