@@ -495,11 +495,9 @@ Partial Public Class Form1
             Next
             Try
                 Dim scale As String = "1"
-                Dim ce As String
-                Dim cn As String
+                Dim ce As String = ""
+                Dim cn As String = ""
                 Dim cx As String = ""
-                ce = ""
-                cn = ""
                 Dim x As String = ""
                 Dim lon0 As String
                 Dim cmerid As Double
@@ -560,11 +558,10 @@ Partial Public Class Form1
                                 r *= 10000
                                 r = Math.Round(r, 2, MidpointRounding.AwayFromZero)
                                 Dim r1 As Double = r - Int(r)
-                                Dim str As String
                                 ' The whole part is written with four digits: 530 becomes "0530"
                                 ' and 9 (no minutes, 9 seconds) "0009", so the two-character slices
                                 ' give minutes and seconds.
-                                str = Int(r).ToString("0000")
+                                Dim str As String = Int(r).ToString("0000")
                                 Dim str1 = str.Substring(0, 2)
                                 Dim str2 = str.Substring(2, 2)
                                 Dim q As Double = Double.Parse(str1)
@@ -607,8 +604,7 @@ Partial Public Class Form1
                                 r *= 10000
                                 r = Math.Round(r, 2, MidpointRounding.AwayFromZero)
                                 Dim r1 As Double = r - Int(r)
-                                Dim str As String
-                                str = Int(r).ToString("0000")
+                                Dim str As String = Int(r).ToString("0000")
                                 Dim str1 = str.Substring(0, 2)
                                 Dim str2 = str.Substring(2, 2)
                                 Dim q As Double = Double.Parse(str1)
@@ -632,10 +628,8 @@ Partial Public Class Form1
                             line = line.Replace(">", ",")
                             cn = line.Split(",")(2)
                         End If
-                        Dim s1 As String
-                        Dim s2 As String
-                        s1 = cmerid.ToString
-                        s2 = cmp.ToString
+                        Dim s1 As String = cmerid.ToString
+                        Dim s2 As String = cmp.ToString
 
                         ' The proj string must use "." as its decimal mark whatever the current
                         ' number format is, so any local separator is swapped back.
