@@ -196,7 +196,7 @@ Partial Public Class Form1
                 If date2(1).Contains("5") Then
                     line_start = "Q=" + date2(1) + " Single Solution~3m "
                 End If
-                cmdtext.Text = "  " + processing_type + " Processing: " + t0.ToString + " " + line_start
+                cmdtext.Text = "  " + processing_type + " Processing: " + t0 + " " + line_start
                 cmdtext.BorderStyle = BorderStyle.None
                 Application.DoEvents()
                 ' Setting Value outside Minimum..Maximum throws. In that case the text updates but
