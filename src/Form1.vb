@@ -84,8 +84,7 @@ Partial Public Class Form1
         End Try
 
         Try
-            Dim pathFilePO As String
-            pathFilePO = Application.StartupPath + "\PPK_Out.pos"
+            Dim pathFilePO As String = Application.StartupPath + "\PPK_Out.pos"
             Dim allLines As String() = System.IO.File.ReadAllLines(pathFilePO)
             ' Calls must follow ts order, because match continues from startnumber.
             For i = 0 To ts.Count - 1
@@ -283,8 +282,7 @@ Partial Public Class Form1
 
                         '------------------Original coordinates---------------
 
-                        Dim t2 As Double
-                        t2 = lineArray(1)
+                        Dim t2 As Double = lineArray(1)
                         Double.TryParse(lineArray(0), i0)
                         t2 = t2 + ((i0 - week0) * 604800)
 
