@@ -51,8 +51,7 @@ Partial Public Class Form1
 
 
                 End If
-                Dim strHostName As String = ""
-                strHostName = System.Net.Dns.GetHostName()
+                Dim strHostName As String = System.Net.Dns.GetHostName()
                 Dim objCurrentLocalization As CultureInfo = CultureInfo.CurrentCulture
                 ' This throws for cultures that have no region, which skips the whole e-mail.
                 Dim ri As New RegionInfo(objCurrentLocalization.LCID)
