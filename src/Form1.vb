@@ -543,9 +543,9 @@ Partial Public Class Form1
                     Dim page_line As String = reader.ReadLine
                     If page_line.Contains(".msi") Then
 
-                        Dim page_line1 As String = page_line.Substring(page_line.IndexOf("WellarelP"), 23)
+                        Dim installer_name As String = page_line.Substring(page_line.IndexOf("WellarelP"), 23)
 
-                        Dim version As String = page_line1.Substring(page_line1.IndexOf("(") + 1, page_line1.IndexOf(")") - 1 - page_line1.IndexOf("("))
+                        Dim version As String = installer_name.Substring(installer_name.IndexOf("(") + 1, installer_name.IndexOf(")") - 1 - installer_name.IndexOf("("))
                         If decimal_char <> "." Then
                             version = version.Replace(".", decimal_char)
                         End If
@@ -562,7 +562,7 @@ Partial Public Class Form1
                                 Try
                                     ' The installer link is the page URL followed by the extracted
                                     ' 23-character name.
-                                    System.Diagnostics.Process.Start(pageurl + page_line1)
+                                    System.Diagnostics.Process.Start(pageurl + installer_name)
                                 Catch
                                 End Try
                             End If
