@@ -161,7 +161,7 @@ Partial Public Class Form1
     Private Sub Sync_Output(ByVal text As String)
         Dim t As DateTime = New DateTime(1)
         Dim i As Object
-        Dim line_start As String = ""
+        Dim quality_text As String = ""
         If processing_type <> "Backward" Then
             processing_type = "GNSS"
         End If
@@ -186,16 +186,16 @@ Partial Public Class Form1
                     processing_type = "Backward"
                 End If
                 If date2(1).Contains("2") Then
-                    line_start = "Q=" + date2(1)
+                    quality_text = "Q=" + date2(1)
                 End If
                 If date2(1).Contains("1") Then
-                    line_start = "Q=" + date2(1)
+                    quality_text = "Q=" + date2(1)
                 End If
                 ' Tested last so that a "5" overrides the plain Q label.
                 If date2(1).Contains("5") Then
-                    line_start = "Q=" + date2(1) + " Single Solution~3m "
+                    quality_text = "Q=" + date2(1) + " Single Solution~3m "
                 End If
-                cmdtext.Text = "  " + processing_type + " Processing: " + t0 + " " + line_start
+                cmdtext.Text = "  " + processing_type + " Processing: " + t0 + " " + quality_text
                 cmdtext.BorderStyle = BorderStyle.None
                 Application.DoEvents()
                 ' Setting Value outside Minimum..Maximum throws. In that case the text updates but
