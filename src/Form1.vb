@@ -216,7 +216,7 @@ Partial Public Class Form1
         Dim line As String = Nothing
         Dim min(1) As Double
         Dim minoffset(0) As Double
-        Dim i0 As Double = 0
+        Dim line_week As Double = 0
         event_found = False
 
         For i As Integer = startline To allLines.Length - 1
@@ -245,11 +245,11 @@ Partial Public Class Form1
                 Dim z0i As Double
                 Dim Q As Double
                 Double.TryParse(lineArray(1), t1)
-                Double.TryParse(lineArray(0), i0)
+                Double.TryParse(lineArray(0), line_week)
                 ' Adds whole weeks relative to week0, so epochs after a week rollover still
                 ' compare in order. For example, with week0 2100, week 2101 and 10 s the result is
                 ' 604810 s.
-                t1 += ((i0 - week0) * 604800)
+                t1 += ((line_week - week0) * 604800)
                 ' An epoch before the trigger time becomes the lower bracket. startnumber is moved
                 ' here so the next call resumes from this line, which assumes ts is in ascending
                 ' order.
@@ -257,8 +257,8 @@ Partial Public Class Form1
                 If t1 - time < 0 And i < allLines.Length - 1 Then
                     startnumber = i
                     t0 = lineArray(1)
-                    Double.TryParse(lineArray(0), i0)
-                    t0 = t0 + ((i0 - week0) * 604800)
+                    Double.TryParse(lineArray(0), line_week)
+                    t0 = t0 + ((line_week - week0) * 604800)
                     x0i = lineArray(3)
                     y0i = lineArray(2)
                     z0i = lineArray(4)
@@ -283,8 +283,8 @@ Partial Public Class Form1
                         '------------------Original coordinates---------------
 
                         Dim t2 As Double = lineArray(1)
-                        Double.TryParse(lineArray(0), i0)
-                        t2 = t2 + ((i0 - week0) * 604800)
+                        Double.TryParse(lineArray(0), line_week)
+                        t2 = t2 + ((line_week - week0) * 604800)
 
                         Dim x0f As Double = lineArray(3)
                         Dim y0f As Double = lineArray(2)
