@@ -654,8 +654,8 @@ Partial Public Class Form1
 
 
                     Next
-                    For x12 = 0 To custom_xml.Count - 1 Step 2
-                        CS_form.local_cslist.Items.Add(custom_xml(x12))
+                    For i = 0 To custom_xml.Count - 1 Step 2
+                        CS_form.local_cslist.Items.Add(custom_xml(i))
                     Next
                 End If
                 If My.Computer.FileSystem.FileExists(Application.StartupPath & "\rem.lst") Then
