@@ -628,19 +628,19 @@ Partial Public Class Form1
                             line = line.Replace(">", ",")
                             cn = line.Split(",")(2)
                         End If
-                        Dim s1 As String = cmerid.ToString
-                        Dim s2 As String = cmp.ToString
+                        Dim lon_text As String = cmerid.ToString
+                        Dim lat_text As String = cmp.ToString
 
                         ' The proj string must use "." as its decimal mark whatever the current
                         ' number format is, so any local separator is swapped back.
                         If decimal_char <> "." Then
-                            s1 = s1.Replace(decimal_char, ".")
-                            s2 = s2.Replace(decimal_char, ".")
+                            lon_text = lon_text.Replace(decimal_char, ".")
+                            lat_text = lat_text.Replace(decimal_char, ".")
                         End If
                         ' One entry is emitted per TMERC block, at its closing tag. Values
                         ' gathered from earlier lines in the block fill the proj string.
                         If line.Contains("</Projection>") And cx = "TMERC" Then
-                            Dim pro As String = "+proj=tmerc +lat_0=" + s2 + " +lon_0=" + s1 + " +k=" + scale + " +x_0=" + ce + " +y_0=" + cn + " +ellps=GRS80 +towgs84=0,0,0,0,0,0,0 +units=m +no_defs"
+                            Dim pro As String = "+proj=tmerc +lat_0=" + lat_text + " +lon_0=" + lon_text + " +k=" + scale + " +x_0=" + ce + " +y_0=" + cn + " +ellps=GRS80 +towgs84=0,0,0,0,0,0,0 +units=m +no_defs"
                             ' custom_xml holds alternating pairs: display name at even indices,
                             ' proj string at the following odd index. The loop below relies on
                             ' this when it adds only the names.
