@@ -109,40 +109,40 @@ Partial Public Class Form1
 
                     If projections.Name.Contains("DHDN") Then
                         'DHDN
-                        Dim mim As String() = {"@germany"}
+                        Dim nad_grids As String() = {"@germany"}
                         ' projections is Shared, so changing its datum here lasts beyond this call
                         ' and affects every later conversion.
                         projections.GeographicInfo.Datum.DatumType = DatumType.GridShift
-                        projections.GeographicInfo.Datum.NadGrids = mim
+                        projections.GeographicInfo.Datum.NadGrids = nad_grids
                     End If
                     If projections.Name.Contains("AGD_1966") Then
                         'agd_1966
-                        Dim mim As String() = {"@A66_NAT"}
+                        Dim nad_grids As String() = {"@A66_NAT"}
                         projections.GeographicInfo.Datum.DatumType = DatumType.GridShift
-                        projections.GeographicInfo.Datum.NadGrids = mim
+                        projections.GeographicInfo.Datum.NadGrids = nad_grids
                     End If
                     If projections.Name.Contains("AGD_1984") Then
                         'agd_1984
-                        Dim mim As String() = {"@A84_NAT"}
+                        Dim nad_grids As String() = {"@A84_NAT"}
                     End If
                     If projections.Name.Contains("NZGD_1949") Then
                         'NZGD_1949
-                        Dim mim As String() = {"@NZGD2KGR"}
+                        Dim nad_grids As String() = {"@NZGD2KGR"}
                         projections.GeographicInfo.Datum.DatumType = DatumType.GridShift
-                        projections.GeographicInfo.Datum.NadGrids = mim
+                        projections.GeographicInfo.Datum.NadGrids = nad_grids
                     End If
                     ' @ENGLAND is the default grid. OSTN15 is checked last, so it wins when both
                     ' flags are set.
                     If projections.GeographicInfo.Name.Contains("OSGB_1936") Then
-                        Dim mim As String() = {"@ENGLAND"}
+                        Dim nad_grids As String() = {"@ENGLAND"}
                         If OSTN02 Then
-                            mim(0) = "@OSTN02"
+                            nad_grids(0) = "@OSTN02"
                         End If
                         If OSTN15 Then
-                            mim(0) = "@OSTN15_2"
+                            nad_grids(0) = "@OSTN15_2"
                         End If
                         projections.GeographicInfo.Datum.DatumType = DatumType.GridShift
-                        projections.GeographicInfo.Datum.NadGrids = mim
+                        projections.GeographicInfo.Datum.NadGrids = nad_grids
                     End If
                 End If
             End If
@@ -151,9 +151,9 @@ Partial Public Class Form1
             ' definition.
             If Projection = "BL72" Then
                 projections = ProjectionInfo.FromProj4String("+proj=lcc +lat_1=49.83333333333334 +lat_2=51.16666666666666 +lat_0=90 +lon_0=4.356939722222222 +x_0=150000.01256 +y_0=5400088.4378 +ellps=intl +towgs84=-106.869,52.2978,-103.724,0.3366,-0.457,1.8422,-1.2747 +units=m +no_defs")
-                Dim mim As String() = {"@Lb72"}
+                Dim nad_grids As String() = {"@Lb72"}
                 projections.GeographicInfo.Datum.DatumType = DatumType.GridShift
-                projections.GeographicInfo.Datum.NadGrids = mim
+                projections.GeographicInfo.Datum.NadGrids = nad_grids
                 res = ""
                 Out = to_geographic(res, xy, z)
 
@@ -310,9 +310,9 @@ Partial Public Class Form1
         ' BL72 sets the shared projections object itself, so it runs also when none was set before.
         If Projection = "BL72" Then
             projections = ProjectionInfo.FromProj4String("+proj=lcc +lat_1=49.83333333333334 +lat_2=51.16666666666666 +lat_0=90 +lon_0=4.356939722222222 +x_0=150000.01256 +y_0=5400088.4378 +ellps=intl +towgs84=-106.869,52.2978,-103.724,0.3366,-0.457,1.8422,-1.2747 +units=m +no_defs")
-            Dim mim As String() = {"@Lb72"}
+            Dim nad_grids As String() = {"@Lb72"}
             projections.GeographicInfo.Datum.DatumType = DatumType.GridShift
-            projections.GeographicInfo.Datum.NadGrids = mim
+            projections.GeographicInfo.Datum.NadGrids = nad_grids
             res = ""
             Out = to_projected(res, xy, z)
 
@@ -323,37 +323,37 @@ Partial Public Class Form1
 
                 If projections.Name.Contains("DHDN") Then
                     'DHDN
-                    Dim mim As String() = {"@germany"}
+                    Dim nad_grids As String() = {"@germany"}
                     projections.GeographicInfo.Datum.DatumType = DatumType.GridShift
-                    projections.GeographicInfo.Datum.NadGrids = mim
+                    projections.GeographicInfo.Datum.NadGrids = nad_grids
                 End If
                 If projections.Name.Contains("AGD_1966") Then
                     'agd_1966
-                    Dim mim As String() = {"@A66_NAT"}
+                    Dim nad_grids As String() = {"@A66_NAT"}
                     projections.GeographicInfo.Datum.DatumType = DatumType.GridShift
-                    projections.GeographicInfo.Datum.NadGrids = mim
+                    projections.GeographicInfo.Datum.NadGrids = nad_grids
                 End If
                 If projections.Name.Contains("AGD_1984") Then
                     'agd_1984
-                    Dim mim As String() = {"@A84_NAT"}
+                    Dim nad_grids As String() = {"@A84_NAT"}
                 End If
                 If projections.Name.Contains("NZGD_1949") Then
                     'NZGD_1949
-                    Dim mim As String() = {"@NZGD2KGR"}
+                    Dim nad_grids As String() = {"@NZGD2KGR"}
                     projections.GeographicInfo.Datum.DatumType = DatumType.GridShift
-                    projections.GeographicInfo.Datum.NadGrids = mim
+                    projections.GeographicInfo.Datum.NadGrids = nad_grids
                 End If
 
                 If projections.GeographicInfo.Name.Contains("OSGB_1936") Then
-                    Dim mim As String() = {"@ENGLAND"}
+                    Dim nad_grids As String() = {"@ENGLAND"}
                     If OSTN02 Then
-                        mim(0) = "@OSTN02"
+                        nad_grids(0) = "@OSTN02"
                     End If
                     If OSTN15 Then
-                        mim(0) = "@OSTN15_2"
+                        nad_grids(0) = "@OSTN15_2"
                     End If
                     projections.GeographicInfo.Datum.DatumType = DatumType.GridShift
-                    projections.GeographicInfo.Datum.NadGrids = mim
+                    projections.GeographicInfo.Datum.NadGrids = nad_grids
                 End If
             End If
             ' A longlat target needs no transform, so the input passes through and Custom_CS is
