@@ -562,14 +562,14 @@ Partial Public Class Form1
                                 ' and 9 (no minutes, 9 seconds) "0009", so the two-character slices
                                 ' give minutes and seconds.
                                 Dim str As String = Int(r).ToString("0000")
-                                Dim str1 = str.Substring(0, 2)
-                                Dim str2 = str.Substring(2, 2)
-                                Dim q As Double = Double.Parse(str1)
-                                Dim q1 As Double = Double.Parse(str2)
+                                Dim min_text = str.Substring(0, 2)
+                                Dim sec_text = str.Substring(2, 2)
+                                Dim minutes As Double = Double.Parse(min_text)
+                                Dim seconds As Double = Double.Parse(sec_text)
                                 ' Any fractional seconds left after rounding, such as the .25 in
                                 ' 5530.25, are added back onto the whole seconds.
-                                q1 += r1
-                                cmerid = Int(cmerid) + str1 / 60 + q1 / 3600.0
+                                seconds += r1
+                                cmerid = Int(cmerid) + min_text / 60 + seconds / 3600.0
                             End If
                             cmerid *= sgn
                         End If
@@ -605,12 +605,12 @@ Partial Public Class Form1
                                 r = Math.Round(r, 2, MidpointRounding.AwayFromZero)
                                 Dim r1 As Double = r - Int(r)
                                 Dim str As String = Int(r).ToString("0000")
-                                Dim str1 = str.Substring(0, 2)
-                                Dim str2 = str.Substring(2, 2)
-                                Dim q As Double = Double.Parse(str1)
-                                Dim q1 As Double = Double.Parse(str2)
-                                q1 += r1
-                                cmp = Int(cmp) + str1 / 60 + q1 / 3600.0
+                                Dim min_text = str.Substring(0, 2)
+                                Dim sec_text = str.Substring(2, 2)
+                                Dim minutes As Double = Double.Parse(min_text)
+                                Dim seconds As Double = Double.Parse(sec_text)
+                                seconds += r1
+                                cmp = Int(cmp) + min_text / 60 + seconds / 3600.0
                             End If
                             cmp *= sgn
                         End If
